@@ -20,7 +20,7 @@ Public Class AddNewProject
         ' readonly
         Me.txtbox_directory.ReadOnly = True
         ' Set directory to preset directory
-        Me.txtbox_directory.Text = "C:\NetistProjects"
+        Me.txtbox_directory.Text = My.Settings.DefaultFilePath
         ' set combobox to preset index
         Me.cbox_type.SelectedIndex = 0
     End Sub

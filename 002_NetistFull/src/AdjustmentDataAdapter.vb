@@ -215,7 +215,7 @@ Public Class AdjustmentDataAdapter
                 ' In this column the SD value is stored squared, not as a plain standard
                 ' deviation.
                 Dim sd = CDbl(reader("SD")) 'squared!!!
-                If levWeightType = NetistOptions.LevellingWeightType.Calculable Then
+                If levWeightType = NetistOptions.LevellingWeightType.Length Then
                     ' With calculable weights the deviation is derived from the stored value, e.g.
                     ' stored 0.25 and accuracy 2.0 give 2.0 * 0.5 = 1.0; otherwise the stored
                     ' value is passed on unchanged.

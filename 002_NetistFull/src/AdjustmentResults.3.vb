@@ -191,7 +191,7 @@ Partial Class AdjustmentResults
         If _dataD.respargps > 0 Then
             If _prj.ProjectOptions.UsedGpsLevellingModel = NetistOptions.GpsLevellingModelType.None Then
                 MyBuilder.Append(String.Format("<tr><td>Number of auxiliary parameters</td><td>{0}</td></tr>", 0))
-            ElseIf _prj.ProjectOptions.UsedGpsLevellingModel = NetistOptions.GpsLevellingModelType.Scale Then
+            ElseIf _prj.ProjectOptions.UsedGpsLevellingModel = NetistOptions.GpsLevellingModelType.ScaleOnly Then
                 MyBuilder.Append(String.Format("<tr><td>Number of auxiliary parameters</td><td>{0}</td></tr>", 1))
             ElseIf _prj.ProjectOptions.UsedGpsLevellingModel = NetistOptions.GpsLevellingModelType.TiltsOnly Then
                 MyBuilder.Append(String.Format("<tr><td>Number of auxiliary parameters</td><td>{0}</td></tr>", 2))
@@ -422,7 +422,7 @@ Partial Class AdjustmentResults
                 MyBuilder.Append("</tr>")
                 MyBuilder.Append("<tr>")
 
-                If _prj.ProjectOptions.UsedGpsLevellingModel = NetistOptions.GpsLevellingModelType.Scale Then
+                If _prj.ProjectOptions.UsedGpsLevellingModel = NetistOptions.GpsLevellingModelType.ScaleOnly Then
                     MyBuilder.Append(String.Format("<td style= text-align:center><i>{0}</i></td>", "Scale (ppm)"))
                     ' Scale is held as a plain factor and multiplied by 1000000 for ppm, e.g.
                     ' 2.5E-06 shows as 2.5000. Its standard deviation is scaled the same way.

@@ -63,7 +63,7 @@ Partial Friend Class AdjustmentResults
                 lv_obsAdj.Items(i).SubItems.Add(Math.Round(_dataD.resy(i), 4))
                 ' Exactly one branch must add a cell. Otherwise the later values land one column
                 ' left of their headers.
-                If _prj.ProjectOptions.UsedLevellingSdType = NetistOptions.LevellingWeightType.VarianceFactor Then
+                If _prj.ProjectOptions.UsedLevellingSdType = NetistOptions.LevellingWeightType.Length Then
                     If _dataD.MultiplyAccFalse Then
                         ' resL is used as a variance factor here. For example, resL = 4 with a
                         ' variance of 1 gives Sqrt(4) = 2. In the other branch, an accuracy of
@@ -202,7 +202,7 @@ Partial Friend Class AdjustmentResults
                 lv_obsStats.Items.Add(_dataD.ress1(i).ToString)
                 lv_obsStats.Items(i).SubItems.Add(_dataD.ress2(i).ToString)
                 lv_obsStats.Items(i).SubItems.Add(Math.Round(_dataD.resy(i), 4))
-                If _prj.ProjectOptions.UsedLevellingSdType = NetistOptions.LevellingWeightType.VarianceFactor Then
+                If _prj.ProjectOptions.UsedLevellingSdType = NetistOptions.LevellingWeightType.Length Then
                     If _dataD.MultiplyAccFalse Then
                         lv_obsStats.Items(i).SubItems.Add(Math.Round(Math.Sqrt(_dataD.resL(i) * _prj.ProjectOptions.AprioriVariances.LevellingVariance), 4))
                     Else
@@ -321,7 +321,7 @@ Partial Friend Class AdjustmentResults
                 lv_obsAdj.Items(i).SubItems.Add(_dataD.ress2(i).ToString)
                 lv_obsAdj.Items(i).SubItems.Add(Math.Round(_dataD.resy(i), 4))
 
-                If _prj.ProjectOptions.UsedLevellingSdType = NetistOptions.LevellingWeightType.VarianceFactor Then
+                If _prj.ProjectOptions.UsedLevellingSdType = NetistOptions.LevellingWeightType.Length Then
                     If _dataD.MultiplyAccFalse Then
                         lv_obsAdj.Items(i).SubItems.Add(Math.Round(Math.Sqrt(_dataD.resL(i) * _prj.ProjectOptions.AprioriVariances.LevellingVariance), 4))
                     Else

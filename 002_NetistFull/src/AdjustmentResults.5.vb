@@ -23,7 +23,7 @@ Partial Class AdjustmentResults
                 lv_obsStats.Items(row).SubItems.Add(Math.Round(_dataD.resy(row), 4))
                 ' The a-priori Sd depends on the levelling weight type. The two Sd cells must
                 ' exist so that the Redundancy and Error cells land at subitems 6 and 7.
-                If _prj.ProjectOptions.UsedLevellingSdType = NetistOptions.LevellingWeightType.Karmflottan Then
+                If _prj.ProjectOptions.UsedLevellingSdType = NetistOptions.LevellingWeightType.Length Then
                     If _dataD.MultiplyAccFalse Then
                         If _dataD.MultiplyAccFalse = True Then
                             ' With MultiplyAccFalse set, resL is scaled only by the a-priori
@@ -241,7 +241,7 @@ Partial Class AdjustmentResults
         tbc_graphs.TabPages.Add("Redundancy, Adjusted Sd Obs")
         ' The PPm tab exists only for this weight type. The tab count is therefore 6 or 7, and any
         ' code that indexes the graph tabs must allow for both.
-        If _prj.ProjectOptions.UsedLevellingSdType = NetistOptions.LevellingWeightType.Karmflottan Then
+        If _prj.ProjectOptions.UsedLevellingSdType = NetistOptions.LevellingWeightType.Length Then
             tbc_graphs.TabPages.Add("PPm")
         End If
     End Sub

@@ -81,7 +81,7 @@ Partial Friend Class AdjustmentResults
 				htmlbuilder.Append("<tr><td>Fixed Stations</td><td>")
 				Dim stationsString As New Text.StringBuilder
 				' A station can appear in several entries, so Distinct lists each name once.
-				For Each stationName As String In constr.FixedCoordinates.Select(Function(c) c.StationName).Distinct
+				For Each stationName As String In constr.FixedCoordinates.Select(Function(c) c.AtStation(_adjData).Name).Distinct
 					If stationsString.Length > 0 Then
 						stationsString.Append(", ")
 					End If
@@ -94,7 +94,7 @@ Partial Friend Class AdjustmentResults
 			If constr.WeightedCoordinates.Count > 0 Then
 				htmlbuilder.Append("<tr><td>Weighted Stations</td><td>")
 				Dim stationsString As New Text.StringBuilder
-				For Each stationName As String In constr.WeightedCoordinates.Select(Function(c) c.StationName).Distinct
+				For Each stationName As String In constr.WeightedCoordinates.Select(Function(c) c.AtStation(_adjData).Name).Distinct
 					If stationsString.Length > 0 Then
 						stationsString.Append(", ")
 					End If
@@ -229,10 +229,10 @@ Partial Friend Class AdjustmentResults
 		For Each _type As Adjustment.Observation.Type In _obscoll.ContainedTypes.Keys
 			htmlbuilder.Append("<tr>")
 			htmlbuilder.Append(String.Format("<td><i>{0}</i></td>", Adjustment.Observation.GetObsTypeDescription(_type)))
-			htmlbuilder.Append(String.Format("<td>{0}</td>", _obscoll(_type).ObsCount))
-			htmlbuilder.Append(String.Format("<td>{0:0.0000}</td>", _obscoll(_type).LeastSquares))
-			htmlbuilder.Append(String.Format("<td>{0:0.0000}</td>", _obscoll(_type).Redundancy))
-			htmlbuilder.Append(String.Format("<td>{0:0.0000}</td>", _obscoll(_type).AposterioriVariance))
+			htmlbuilder.Append(String.Format("<td>{0}</td>", _obscoll.Stats(_type).ObsCount))
+			htmlbuilder.Append(String.Format("<td>{0:0.0000}</td>", _obscoll.Stats(_type).LeastSquares))
+			htmlbuilder.Append(String.Format("<td>{0:0.0000}</td>", _obscoll.Stats(_type).Redundancy))
+			htmlbuilder.Append(String.Format("<td>{0:0.0000}</td>", _obscoll.Stats(_type).AposterioriVariance))
 			htmlbuilder.Append("</tr>")
 			
 		Next
@@ -255,8 +255,8 @@ Partial Friend Class AdjustmentResults
 			htmlbuilder.Append(String.Format("<table width={0}>", "25%"))
 			' CenterOfNetwork holds radians. Index 0 is the latitude and index 1 the longitude;
 			' both are shown as DMS with 3 decimals.
-			htmlbuilder.Append(String.Format("<tr><td>{0}</td><td>{1}</td></tr>","Barycentric Latitude",Degree.Deg2Dms(_gpst.CenterOfNetwork(0)/NetistFull.Degree2Radian, 3)))
-			htmlbuilder.Append(String.Format("<tr><td>{0}</td><td>{1}</td></tr>","Barycentric Longitude",Degree.Deg2Dms(_gpst.CenterOfNetwork(1)/NetistFull.Degree2Radian, 3)))
+			htmlbuilder.Append(String.Format("<tr><td>{0}</td><td>{1}</td></tr>","Barycentric Latitude",Degree.Deg2Dms(_gpst.CenterOfNetwork(0)/Degree.Deg2Rad, 3)))
+			htmlbuilder.Append(String.Format("<tr><td>{0}</td><td>{1}</td></tr>","Barycentric Longitude",Degree.Deg2Dms(_gpst.CenterOfNetwork(1)/Degree.Deg2Rad, 3)))
 			htmlbuilder.Append("</table>")
 			htmlbuilder.Append(String.Format("<table width={0} border={1}>","50%","1"))
 			htmlbuilder.Append("<tr><th>Parameter</th><th>Adjusted Value</th><th>Sd</th></tr>")
@@ -298,7 +298,7 @@ Partial Friend Class AdjustmentResults
 				End If
 			ElseIf TypeOf _obs Is Adjustment.TerrestrialObservation Then
 				Dim obs As Adjustment.TerrestrialObservation = CType(_obs,Adjustment.TerrestrialObservation)
-				Dim extNE As Double = obs.Extnorm_error(aposvar, CInt(System.Math.Round(aposred)))
+				Dim extNE As Double = obs.ExternalNormError(aposvar, CInt(System.Math.Round(aposred)))
 				If Not Double.IsNaN(extNE) Then
 					If Not stTests.SingleObservationSnooping(extNE) Then
 						nOutliers += 1
@@ -315,7 +315,7 @@ Partial Friend Class AdjustmentResults
 		Dim stDim As Adjustment.Dimension = _geoProc.Dimension
 		Dim isOrthom As Boolean = _geoProc.ProcessData.Options.HeightMode = NetistOptions.HeightType.Orthometric
 		
-		Dim projMethod As Coordinates.ProjectionFormula = _geoProc.ProcessData.ProjectionFormula
+		Dim projMethod As ProjectionFormulas.ProjectionFormula = _geoProc.ProcessData.ProjectionFormula
 		'Remove columns if not needed
 		
 		If stDim = Adjustment.Dimension.Projected2D Or stDim = Adjustment.Dimension.Geodetic2D Then
@@ -346,8 +346,8 @@ Partial Friend Class AdjustmentResults
 		If stDim = Adjustment.Dimension.Geodetic3D And dispUnit = NetistOptions.CoordinateType.Geodetic Then
 			For Each _stat As Adjustment.Station In _geoProc.ProcessData.Stations.Values
 				itm = New ListViewItem(_stat.Name)
-				itm.SubItems.AddRange(New String(){	Degree.Deg2Dms((_stat.Coordinates(0)/Degree2Radian),5),
-				                      				Degree.Deg2Dms((_stat.Coordinates(1)/Degree2Radian),5),
+				itm.SubItems.AddRange(New String(){	Degree.Deg2Dms((_stat.Coordinates(0)/Degree.Deg2Rad),5),
+				                      				Degree.Deg2Dms((_stat.Coordinates(1)/Degree.Deg2Rad),5),
 				                      				If(isOrthom = False, _stat.Coordinates(2).ToString(mF), (_stat.Coordinates(2) - _stat.GeoidHeight).ToString(mF)),
 				                      				"","",""})
 				lv_stations.Items.Add(itm)

@@ -97,7 +97,7 @@ Partial Friend Class AdjustmentResults
             ' added for horizontal angles.
             If item.ObservationType = Observation.Type.HorizontalAngle Then _
                 lvitem.SubItems.Insert(1, New ListViewItem.ListViewSubItem(lvitem, _
-                                                                           DirectCast(item, HorizontalAngle).BackStation(data).Name))
+                                                                           DirectCast(item, HorizontalAngle).BacksightStation(data).Name))
             lv.Items.Add(lvitem)
         Next
     End Sub
@@ -138,7 +138,7 @@ Partial Friend Class AdjustmentResults
                 ' Names appear only on the first row, so the three component rows read as one
                 ' baseline.
                 Dim lvitem As New ListViewItem(If(j = 0, _
-                                                  item.BaseStation(data).Name, _
+                                                  item.AtStation(data).Name, _
                                                   "")) With {.UseItemStyleForSubItems = False}
                 lvitem.SubItems.AddRange({If(j = 0, _
                                              item.ToStation(data).Name, _
@@ -173,7 +173,7 @@ Partial Friend Class AdjustmentResults
         Dim data = _geoProc.ProcessData
         Dim isStatTab = lv Is lv_obsStats 'is Statistical Observations Tab
         Dim unitStr As String
-        If _prj.ProjectOptions.UsedCoordinateType = Positions.SphericalCoordType.Dms Then
+        If _prj.ProjectOptions.UsedCoordinateType = NetistOptions.CoordinateType.Geodetic Then
             unitStr = "(dms)"
         Else
             unitStr = "(m)"

@@ -447,7 +447,7 @@ Public Class ApproximateResults
         str.Append(String.Format("<tr><td>Date</td><td>{0}</td></tr>", DateTime.Now))
         ' The height label follows the HeightMode option; the values below are read the same way
         ' in either mode.
-        Dim coordinateSystemHeightKey = If(options.HeightMode = NetistOptions.HeightModeType.Ellipsoid, "Ellipsoid Height", "Orthometric Height")
+        Dim coordinateSystemHeightKey = If(options.HeightMode = NetistOptions.HeightType.Ellipsoidal, "Ellipsoid Height", "Orthometric Height")
         str.Append(String.Format("<tr><td>Coordinate Type</td><td>{0} - {1} - {2}</td></tr>", "Easting/X", "Northing/Y", coordinateSystemHeightKey))
         str.Append(String.Format("<tr><td>Ellipsoid</td><td>{0}</td></tr>", options.UsedEllipsoid.EllipsoidName))
         str.Append(String.Format("<tr><td>Projection</td><td>{0}</td></tr>", options.UsedProjection.ProjectionName))
@@ -521,7 +521,7 @@ Public Class ApproximateResults
         str.Append("<table>")
         str.Append(String.Format("<tr><td>Project Name</td><td>{0}</td></tr>", prj.ProjectName))
         str.Append(String.Format("<tr><td>Date</td><td>{0}</td></tr>", DateTime.Now))
-        Dim coordinateSystemHeightKey = If(options.HeightMode = NetistOptions.HeightModeType.Ellipsoid, "Ellipsoid Height", "Orthometric Height")
+        Dim coordinateSystemHeightKey = If(options.HeightMode = NetistOptions.HeightType.Ellipsoidal, "Ellipsoid Height", "Orthometric Height")
         str.Append(String.Format("<tr><td>Coordinate Type</td><td>{0}/{1}/{2}</td></tr>", "Latitude", "Longitude", coordinateSystemHeightKey))
         str.Append(String.Format("<tr><td>Ellipsoid</td><td>{0}</td></tr>", options.UsedEllipsoid.EllipsoidName))
         str.Append(String.Format("<tr><td>Projection</td><td>{0}</td></tr>", "-"))

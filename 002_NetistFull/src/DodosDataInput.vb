@@ -28,7 +28,7 @@ Public Class DodosDataInput
 
         ' Index 0 is the name and index 1 is the type, so neither gets a number format. In Degrees
         ' mode columns 5 and 6 are left out, because dgv_DMS_CellFormatting renders them.
-        If project.ProjectOptions.UsedCoordinateType = NetistOptions.CoordinateType.Degrees Then
+        If project.ProjectOptions.UsedCoordinateType = NetistOptions.CoordinateType.Geodetic Then
             For Each col As DataGridViewColumn In Me.dgv_stations.Columns
                 If col.Index > 1 And col.Index < 5 Then
                     ' Shows at most four decimals, for example 12.30000 is shown as 12.3.
@@ -105,7 +105,7 @@ Public Class DodosDataInput
         Me.BindSpiritLevelling2Dgv()
         Me.BindTrigonometricLevelling2Dgv()
         Me.BindGpsLevelling2Dgv()
-        ManualCenterParent(Me)
+        ExtensionMethods.ManualCenterParent(Me)
     End Sub
 
     Private Sub BindStations2Dgv()
@@ -134,7 +134,7 @@ Public Class DodosDataInput
         If project.ProjectOptions.UsedCoordinateType = NetistOptions.CoordinateType.Projected Then
             Me.dgv_stations_approx1.HeaderText = "Easting (m)"
             Me.dgv_stations_approx2.HeaderText = "Northing (m)"
-        ElseIf project.ProjectOptions.UsedCoordinateType = NetistOptions.CoordinateType.Degrees Then
+        ElseIf project.ProjectOptions.UsedCoordinateType = NetistOptions.CoordinateType.Geodetic Then
             Me.dgv_stations_approx1.HeaderText = "Latitude (dms)"
             Me.dgv_stations_approx2.HeaderText = "Longitude (dms)"
         End If
@@ -272,7 +272,7 @@ Public Class DodosDataInput
         ' with RefreshEdit. Writing the parsed decimal into the editor here overrides that revert,
         ' so the two checks must stay in this order. Column 5 is parsed with 90 and column 6 with
         ' 180.
-        If Me.project.ProjectOptions.UsedCoordinateType = NetistOptions.CoordinateType.Degrees Then
+        If Me.project.ProjectOptions.UsedCoordinateType = NetistOptions.CoordinateType.Geodetic Then
             If e.ColumnIndex = 5 Then
                 If Degree.TryParseDMS(CStr(e.FormattedValue), 90, doubleValue) Then
                     dgv_stations.EditingControl.Text = doubleValue.ToString

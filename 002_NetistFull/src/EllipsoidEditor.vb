@@ -34,7 +34,7 @@ Public Class EllipsoidEditor
         ' Name is locked when editing because updates find the stored element by EllipsoidName.
         txtbox_name.ReadOnly = True
 
-        If type = XmlFilesPE.BuildType.Default Then
+        If type = XmlFilesPE.BuildType.BuiltIn Then
             ' Built-in ellipsoids only close with Cancel, so nothing is written.
             AddHandler btn_edit.Click, AddressOf btn_cancel_Click
 

@@ -7,6 +7,7 @@ Public Module ExtensionMethods
     ''' Turns on double buffering, which can help reduce flickering 
     ''' when adding many controls to a form (ie with tabpages).
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Public Sub DoubleBuffered(ByVal dgv As DataGridView, ByVal setting As Boolean)
         ' DoubleBuffered is a protected Control property, so it is set through reflection on the
         ' runtime type.
@@ -19,6 +20,7 @@ Public Module ExtensionMethods
     ''' Turns on double buffering, which can help reduce flickering 
     ''' when adding many controls to a form (ie with tabpages).
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Public Sub DoubleBuffered(ByVal lv As ListView, ByVal setting As Boolean)
         Dim lvType As Type = lv.[GetType]()
         Dim pi As PropertyInfo = lvType.GetProperty("DoubleBuffered", BindingFlags.Instance Or BindingFlags.NonPublic)
@@ -29,6 +31,7 @@ Public Module ExtensionMethods
     ''' Turns on double buffering, which can help reduce flickering 
     ''' when adding many controls to a form (ie with tabpages).
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Public Sub DoubleBuffered(ByVal control As Control, ByVal setting As Boolean)
         ' This overload covers any control; the DataGridView and ListView overloads do the same.
         Dim controlType As Type = control.[GetType]()
@@ -36,6 +39,7 @@ Public Module ExtensionMethods
         pi.SetValue(control, setting, Nothing)
     End Sub
 
+    <System.Runtime.CompilerServices.Extension()>
     Public Sub ManualCenterParent(ByVal form As Form)
         If form.Owner IsNot Nothing Then
             ' Each division yields a Double, rounded on conversion. Example: owner at X 100 and
@@ -47,6 +51,7 @@ Public Module ExtensionMethods
     ''' <summary>
     ''' Shuffle a list.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Public Sub SuffleList(Of T)(ByVal list As List(Of T))
         If list.Count = 0 Then
             Return
@@ -68,6 +73,7 @@ Public Module ExtensionMethods
     ''' <summary>
     ''' Copies the selected content from a listview 
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Public Sub CopyFromListView(lv As ListView)
         Dim items = lv.SelectedItems
 

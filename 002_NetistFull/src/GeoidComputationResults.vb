@@ -15,7 +15,7 @@ Public Class GeoidComputationResults
     Private geoidReader As GeoidFileReader
 
     Private Sub GeoidComputationForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        ManualCenterParent(Me)
+        ExtensionMethods.ManualCenterParent(Me)
     End Sub
 
     ''' <summary>

@@ -50,7 +50,7 @@ Public Class InputDataForm
                 Me.dCol_ts2_dsValue.HeaderText = "Slope/Horiz. Distance (m)"
         End Select
 
-        If Me.prj.ProjectOptions.UsedLevellingSdType = NetistOptions.UsedLevellingSd.Km Then
+        If Me.prj.ProjectOptions.UsedLevellingSdType = NetistOptions.LevellingWeightType.Length Then
             dCol_lev_sd.HeaderText = "Length (km)"
         End If
 

@@ -50,7 +50,7 @@ Partial Public Class LevellingAdjustment
     Private Sub FillSpiritLevelling()
 
         Dim b As NetistDb.LevellingSetTable = _prj.DatabaseData.SpiritLevelling
-        Dim h1 As NetistDb.StationTable = _prj.DatabaseData.Stations
+        Dim h1 As NetistDb.Stations1DTable = _prj.DatabaseData.Stations
 
         ' The filter keeps only rows whose selected flag equals 1. CurrentRows leaves out deleted
         ' rows.
@@ -86,7 +86,7 @@ Partial Public Class LevellingAdjustment
 
 
         Dim b As NetistDb.TotalStationSetTable = _prj.DatabaseData.TrigLevelling
-        Dim h1 As NetistDb.StationTable = _prj.DatabaseData.Stations
+        Dim h1 As NetistDb.Stations1DTable = _prj.DatabaseData.Stations
 
         Dim selector As String = b.ColumnSelected.ColumnName + "=1"
 
@@ -127,7 +127,7 @@ Partial Public Class LevellingAdjustment
 
 
         Dim b As NetistDb.GpsLevellingSetTable = _prj.DatabaseData.GpsLevelling
-        Dim h1 As NetistDb.StationTable = _prj.DatabaseData.Stations
+        Dim h1 As NetistDb.Stations1DTable = _prj.DatabaseData.Stations
 
         Dim selector As String = b.ColumnSelected.ColumnName + "=1"
 

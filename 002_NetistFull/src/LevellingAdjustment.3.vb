@@ -43,8 +43,7 @@ Partial Public Class LevellingAdjustment
 
         Dim U2 As New MatLibO.Matrix(1, data.resunk - 1)
         U2 = A * 0.000000000001 * A.Transpose
-        U2 = U2.CholeskyDecomposition(0.000000000000001)
-        U2 = U2.Inverse()
+        U2 = U2.CholeskyDecomposition(0.000000000000001).Inverse()
 
         Dim G As New MatLibO.Matrix(data.resunk - 1, data.resunk - 1)
         ' Adding the constraint term makes the rank-deficient normal matrix invertible.

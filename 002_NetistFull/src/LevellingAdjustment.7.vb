@@ -107,25 +107,25 @@ Partial Public Class LevellingAdjustment
         Dim Qyy As New Matrix(ProjectOptions.UsedGpsLevellingModel, 0)
         Dim ux As New Matrix(data.resunk - 1, 0)
         For i As Integer = 0 To data.resunk - 1
-            ux.set_Element(i, 0, dx(i))
+            ux.Element(i, 0) = dx(i)
         Next
         For i As Integer = 0 To ProjectOptions.UsedGpsLevellingModel Step 1
             For j As Integer = 0 To ProjectOptions.UsedGpsLevellingModel Step 1
-                Nyy.set_Element(i, j, data.resNyy(i, j))
+                Nyy.Element(i, j) = data.resNyy(i, j)
             Next
         Next
         For i As Integer = 0 To data.resunk - 1
             For j As Integer = 0 To ProjectOptions.UsedGpsLevellingModel Step 1
-                Nxy.set_Element(i, j, data.resNxy(i, j))
+                Nxy.Element(i, j) = data.resNxy(i, j)
             Next
         Next
 
         For i As Integer = 0 To ProjectOptions.UsedGpsLevellingModel Step 1
-            uy.set_Element(i, 0, data.resuy(i))
+            uy.Element(i, 0) = data.resuy(i)
         Next
         For i As Integer = 0 To data.respar - 1
             For j As Integer = 0 To ProjectOptions.UsedGpsLevellingModel Step 1
-                Bgps.set_Element(i, j, data.resBgps(i, j))
+                Bgps.Element(i, j) = data.resBgps(i, j)
             Next
         Next
         ' Back-substitution for the GNSS model parameters: Nyy inverse * (uy - Nxy transposed *
@@ -137,13 +137,13 @@ Partial Public Class LevellingAdjustment
         Dim N33TELIKO As New Matrix(data.respar - 1, data.respar - 1)
         Dim ident As New Matrix(data.respar - 1, data.respar - 1)
         For j As Integer = 0 To data.respar - 1
-            ident.set_Element(j, j, 1)
+            ident.Element(j, j) = 1
         Next
 
         Dim W33new As New Matrix(data.respar - 1, data.respar - 1)
         For i As Integer = 0 To data.respar - 1
             For j As Integer = 0 To data.respar - 1
-                W33new.set_Element(i, j, data.resp(i, j))
+                W33new.Element(i, j) = data.resp(i, j)
             Next
         Next
         ''THIS PIECE OF CODE GIVES O C NUMBER 18434
@@ -165,7 +165,7 @@ Partial Public Class LevellingAdjustment
             w(i) = data.resb(i) - tempw(i)
         Next
         For i As Integer = 0 To data.respar - 1
-            h.set_Element(i, w(i))
+            h.Element(i) = w(i)
         Next
         Dim v As Vector = New Vector(data.respar - 1)
         v = N33TELIKO * h ' apo dalili 1.3
@@ -186,7 +186,7 @@ Partial Public Class LevellingAdjustment
         Dim CxxMatrix As New Matrix(data.resunk - 1, data.resunk - 1)
         For i As Integer = 0 To data.resunk - 1
             For j As Integer = 0 To data.resunk - 1
-                CxxMatrix.set_Element(i, j, CXX(i, j))
+                CxxMatrix.Element(i, j) = CXX(i, j)
             Next
         Next
         ' GetQyy may set Gpsfailed. The check must follow it, so that rescxdgv and all later
@@ -207,13 +207,13 @@ Partial Public Class LevellingAdjustment
         Dim cyl(data.respar - 1) As Double
 
         For i As Integer = 0 To data.respar - 1 'fwtizei ta proanaferomena dianismata h kai v sta simeia gia oi kataxwriseis
-            vkapl(i) = v.get_Element(i)
+            vkapl(i) = v.Element(i)
         Next
         Dim A32asolutetimi As New Matrix(data.respar - 1, data.resunk - 1)
 
         For i As Integer = 0 To data.respar - 1
             For j As Integer = 0 To data.resunk - 1
-                A32asolutetimi.set_Element(i, j, data.resa(i, j))
+                A32asolutetimi.Element(i, j) = data.resa(i, j)
             Next
         Next
 
@@ -224,7 +224,7 @@ Partial Public Class LevellingAdjustment
         C33asolutetimi = skap22 * (Bgps * (Bgps.Transpose * W33new * Bgps).CholeskyDecomposition(1 / (10 ^ 15)).Inverse * Bgps.Transpose) + N33TELIKO * (A32asolutetimi * CxxMatrix * A32asolutetimi.Transpose) * N33TELIKO.Transpose
 
         For i As Integer = 0 To data.respar - 1
-            cyl(i) = Math.Sqrt(C33asolutetimi.get_Element(i, i))
+            cyl(i) = Math.Sqrt(C33asolutetimi.Element(i, i))
         Next
 
         Dim C44telikoapantan As New Matrix(data.respar - 1, data.respar - 1)
@@ -235,7 +235,7 @@ Partial Public Class LevellingAdjustment
 
         Dim cyl2(data.respar - 1) As Double
         For i As Integer = 0 To data.respar - 1
-            cyl2(i) = Math.Max(C44telikoapantan.get_Element(i, i), 0)
+            cyl2(i) = Math.Max(C44telikoapantan.Element(i, i), 0)
             cyl2(i) = Math.Sqrt(cyl2(i))
         Next
 
@@ -278,7 +278,7 @@ Partial Public Class LevellingAdjustment
         ' gives infinity or NaN.
         If data.respar1 > 0 Then
             For i = 0 To data.respar1 - 1
-                suv1 = zete.get_Element(i) * v.get_Element(i) + suv1
+                suv1 = zete.Element(i) * v.Element(i) + suv1
                 sureduga1 = redud(i) + sureduga1
             Next
             sureduga1 = suv1 / sureduga1
@@ -287,7 +287,7 @@ Partial Public Class LevellingAdjustment
 
         If data.respartri > 0 Then
             For i = 0 To data.respartri - 1
-                suv2 = suv2 + zete.get_Element(i + data.respar1) * v.get_Element(i + data.respar1)
+                suv2 = suv2 + zete.Element(i + data.respar1) * v.Element(i + data.respar1)
                 sureduga2 = sureduga2 + redud(i + data.respar1)
             Next
             sureduga2 = suv2 / sureduga2
@@ -296,7 +296,7 @@ Partial Public Class LevellingAdjustment
 
         If data.respargps > 0 Then
             For i = 0 To data.respargps - 1
-                suv3 = suv3 + zete.get_Element(i + data.respar1 + data.respartri) * v.get_Element(i + data.respar1 + data.respartri)
+                suv3 = suv3 + zete.Element(i + data.respar1 + data.respartri) * v.Element(i + data.respar1 + data.respartri)
                 sureduga3 = sureduga3 + redud(i + data.respar1 + data.respartri)
             Next
             sureduga3 = suv3 / sureduga3
@@ -312,7 +312,7 @@ Partial Public Class LevellingAdjustment
 
 
         For i As Integer = 0 To data.respar - 1
-            v.set_Element(i, vkapl(i))
+            v.Element(i) = vkapl(i)
         Next
 
         data.resvkapl = vkapl
@@ -322,14 +322,14 @@ Partial Public Class LevellingAdjustment
             ' Model 0 has one parameter and TiltsOnly has two; any other model has three. An
             ' exception leaves without calling GNSS.
             If ProjectOptions.UsedGpsLevellingModel = 0 Then
-                data.resGMODEL1 = Qyy.get_Element(0, 0)
+                data.resGMODEL1 = Qyy.Element(0, 0)
             ElseIf ProjectOptions.UsedGpsLevellingModel = NetistOptions.GpsLevellingModelType.TiltsOnly Then
-                data.resGMODEL1 = Qyy.get_Element(0, 0)
-                data.resGMODEL2 = Qyy.get_Element(1, 0)
+                data.resGMODEL1 = Qyy.Element(0, 0)
+                data.resGMODEL2 = Qyy.Element(1, 0)
             Else
-                data.resGMODEL1 = Qyy.get_Element(0, 0)
-                data.resGMODEL2 = Qyy.get_Element(1, 0)
-                data.resGMODEL3 = Qyy.get_Element(2, 0)
+                data.resGMODEL1 = Qyy.Element(0, 0)
+                data.resGMODEL2 = Qyy.Element(1, 0)
+                data.resGMODEL3 = Qyy.Element(2, 0)
             End If
         Catch ex As Exception
 

@@ -122,32 +122,32 @@ Partial Public Class LevellingAdjustment
 
                 ' Dimensions are passed as last indices, matching the 0 To loops below, so there
                 ' are UsedGpsLevellingModel + 1 help parameters.
-                Dim Nyy As New Matrix(UsedGpsLevellingModel, UsedGpsLevellingModel)
-                Dim Nxy As New Matrix(data.resunk - 1, UsedGpsLevellingModel)
-                Dim uy As New Matrix(UsedGpsLevellingModel, 0)
-                Dim Bgps As New Matrix(data.respar - 1, UsedGpsLevellingModel)
-                Dim vy As New Matrix(UsedGpsLevellingModel, 0)
+                Dim Nyy As New Matrix(ProjectOptions.UsedGpsLevellingModel, ProjectOptions.UsedGpsLevellingModel)
+                Dim Nxy As New Matrix(data.resunk - 1, ProjectOptions.UsedGpsLevellingModel)
+                Dim uy As New Matrix(ProjectOptions.UsedGpsLevellingModel, 0)
+                Dim Bgps As New Matrix(data.respar - 1, ProjectOptions.UsedGpsLevellingModel)
+                Dim vy As New Matrix(ProjectOptions.UsedGpsLevellingModel, 0)
                 Dim healpd_v As New Matrix(data.resunk - 1, 0)
 
                 For i = 0 To data.resunk - 1
-                    healpd_v.set_Element(i, 0, healpd(i))
+                    healpd_v.Element(i, 0) = healpd(i)
                 Next
-                For i = 0 To UsedGpsLevellingModel
-                    For j = 0 To UsedGpsLevellingModel
-                        Nyy.set_Element(i, j, data.resNyy(i, j))
+                For i = 0 To ProjectOptions.UsedGpsLevellingModel
+                    For j = 0 To ProjectOptions.UsedGpsLevellingModel
+                        Nyy.Element(i, j) = data.resNyy(i, j)
                     Next
                 Next
                 For i = 0 To data.resunk - 1
-                    For j = 0 To UsedGpsLevellingModel
-                        Nxy.set_Element(i, j, data.resNxy(i, j))
+                    For j = 0 To ProjectOptions.UsedGpsLevellingModel
+                        Nxy.Element(i, j) = data.resNxy(i, j)
                     Next
                 Next
-                For i = 0 To UsedGpsLevellingModel
-                    uy.set_Element(i, 0, data.resuy(i))
+                For i = 0 To ProjectOptions.UsedGpsLevellingModel
+                    uy.Element(i, 0) = data.resuy(i)
                 Next
                 For i = 0 To data.respar - 1
-                    For j = 0 To UsedGpsLevellingModel
-                        Bgps.set_Element(i, j, data.resBgps(i, j))
+                    For j = 0 To ProjectOptions.UsedGpsLevellingModel
+                        Bgps.Element(i, j) = data.resBgps(i, j)
                     Next
                 Next
 
@@ -158,12 +158,12 @@ Partial Public Class LevellingAdjustment
                 Dim QuuGps As New Matrix(data.respar - 1, data.respar - 1)
                 Dim Identity As New Matrix(data.respar - 1, data.respar - 1)
                 For i = 0 To data.respar - 1
-                    Identity.set_Element(i, i, 1)
+                    Identity.Element(i, i) = 1
                 Next
                 Dim PGPS As New Matrix(data.respar - 1, data.respar - 1)
                 For i = 0 To data.respar - 1
                     For j = 0 To data.respar - 1
-                        PGPS.set_Element(i, j, data.resp(i, j))
+                        PGPS.Element(i, j) = data.resp(i, j)
                     Next
                 Next
                 ' Projector I - B(BᵀPB)⁻¹BᵀP. Applied to the misclosures, it removes what the help
@@ -186,7 +186,7 @@ Partial Public Class LevellingAdjustment
                     lg(i) = data.resb(i) - Bxs(i)
                 Next
                 For i = 0 To data.respar - 1
-                    vkap0.set_Element(i, lg(i))
+                    vkap0.Element(i) = lg(i)
                 Next
 
                 Dim vkap As New Vector(data.respar - 1)
@@ -198,7 +198,7 @@ Partial Public Class LevellingAdjustment
                 ' observations, 10 unknowns and model value 2 give 20 - 10 + 1 - 2 - 1 = 8. A zero
                 ' result makes So22kap infinite or NaN, and that spreads to every covariance
                 ' below.
-                data.resf = data.respar - data.resunk + 1 - UsedGpsLevellingModel - 1
+                data.resf = data.respar - data.resunk + 1 - ProjectOptions.UsedGpsLevellingModel - 1
                 Dim So22kap As Double = a1 / data.resf
                 data.resskap22 = So22kap
 
@@ -215,7 +215,7 @@ Partial Public Class LevellingAdjustment
                 Dim CxFullm As New Matrix(data.resunk - 1, data.resunk - 1)
                 For i = 0 To data.resunk - 1
                     For j = 0 To data.resunk - 1
-                        CxFullm.set_Element(i, j, CxFull(i, j))
+                        CxFullm.Element(i, j) = CxFull(i, j)
                     Next
                 Next
                 GetQyy(So22kap, CxFullm, Nyy, Nxy)
@@ -238,12 +238,12 @@ Partial Public Class LevellingAdjustment
                 Dim Cxobs As New Matrix(data.resunk - 1, data.resunk - 1)
                 For i = 0 To data.resunk - 1
                     For j = 0 To data.resunk - 1
-                        Cpayl.set_Element(i, j, payl(i, j))
+                        Cpayl.Element(i, j) = payl(i, j)
                     Next
                 Next
                 For i = 0 To data.resunk - 1
                     For j = 0 To data.resunk - 1
-                        Cxobs.set_Element(i, j, data.resN(i, j))
+                        Cxobs.Element(i, j) = data.resN(i, j)
                     Next
                 Next
                 ' s0²·Q·N·Q is the share of height covariance that comes from the observations.
@@ -252,27 +252,27 @@ Partial Public Class LevellingAdjustment
                 Cxcy = Cpayl * Cxobs * Cpayl
                 Cxcy = So22kap * Cxcy
                 Dim bkap As New Matrix(data.resunk - 1, data.resunk - 1)
-                bkap.set_Element(n, n, 1 / (data.resw(n) ^ 2))
+                bkap.Element(n, n) = 1 / (data.resw(n) ^ 2)
                 Cxc = Cpayl * bkap * Cpayl
                 Cxc = So22kap * Cxc
                 Dim Cxcydiagon(data.resunk - 1), Cxcdiagon(data.resunk - 1) As Double
                 For i = 0 To data.resunk - 1
                     ' Rounding can push a diagonal just below zero, and the clamp keeps Sqrt from
                     ' returning NaN.
-                    Cxcy.set_Element(i, i, Max(Cxcy.get_Element(i, i), 0))
-                    Cxc.set_Element(i, i, Max(Cxc.get_Element(i, i), 0))
-                    Cxcydiagon(i) = Round(Sqrt(CDbl(Cxcy.get_Element(i, i))), 4)
-                    Cxcdiagon(i) = Round(Sqrt(CDbl(Cxc.get_Element(i, i))), 4)
+                    Cxcy.Element(i, i) = Max(Cxcy.Element(i, i), 0)
+                    Cxc.Element(i, i) = Max(Cxc.Element(i, i), 0)
+                    Cxcydiagon(i) = Round(Sqrt(CDbl(Cxcy.Element(i, i))), 4)
+                    Cxcdiagon(i) = Round(Sqrt(CDbl(Cxc.Element(i, i))), 4)
                 Next
 
                 Dim vkapl(data.respar - 1), rescvl(data.respar - 1), rescyl(data.respar - 1) As Double
                 For i = 0 To data.respar - 1
-                    vkapl(i) = vkap.get_Element(i)
+                    vkapl(i) = vkap.Element(i)
                 Next
                 Dim AM As New Matrix(data.respar - 1, data.resunk - 1)
                 For i = 0 To data.respar - 1
                     For j = 0 To data.resunk - 1
-                        AM.set_Element(i, j, data.resa(i, j))
+                        AM.Element(i, j) = data.resa(i, j)
                     Next
                 Next
                 Dim Cxslust As New Matrix(data.respar - 1, data.respar - 1)
@@ -281,7 +281,7 @@ Partial Public Class LevellingAdjustment
                 Cxslust = (So22kap * (Bgps * (((Bgps.transpose * PGPS) * Bgps).CholeskyDecomposition(0.000000000000001).Inverse) * Bgps.transpose) + (QuuGps * (AM * CxFullm * AM.transpose) * QuuGps.transpose))
 
                 For i = 0 To data.respar - 1
-                    rescyl(i) = Sqrt(CDbl(Cxslust.get_Element(i, i)))
+                    rescyl(i) = Sqrt(CDbl(Cxslust.Element(i, i)))
                 Next
 
                 Dim Cvslust As New Matrix(data.respar - 1, data.respar - 1)
@@ -292,7 +292,7 @@ Partial Public Class LevellingAdjustment
 
                 Dim CVDOsl(data.respar - 1) As Double
                 For i = 0 To data.respar - 1
-                    CVDOsl(i) = Max(Cvslust.get_Element(i, i), 0)
+                    CVDOsl(i) = Max(Cvslust.Element(i, i), 0)
                     CVDOsl(i) = Sqrt(CVDOsl(i))
                 Next
 
@@ -328,7 +328,7 @@ Partial Public Class LevellingAdjustment
                 ' numbers. A zero sum gives Infinity or NaN rather than an exception.
                 If data.respar1 > 0 Then
                     For i = 0 To data.respar1 - 1
-                        vppp = (aq.get_Element(i) * vkap.get_Element(i)) + vppp
+                        vppp = (aq.Element(i) * vkap.Element(i)) + vppp
                         ppaa = resVD(i) + ppaa
                     Next
                     ppaa = vppp / ppaa
@@ -337,7 +337,7 @@ Partial Public Class LevellingAdjustment
 
                 If data.respartri > 0 Then
                     For i = 0 To data.respartri - 1
-                        vpa += aq.get_Element(i + data.respar1) * vkap.get_Element(i + data.respar1)
+                        vpa += aq.Element(i + data.respar1) * vkap.Element(i + data.respar1)
                         paa += resVD(i + data.respar1)
                     Next
                     paa = vpa / paa
@@ -346,7 +346,7 @@ Partial Public Class LevellingAdjustment
 
                 If data.respargps > 0 Then
                     For i = 0 To data.respargps - 1
-                        vpp += aq.get_Element(i + data.respar1 + data.respartri) * vkap.get_Element(i + data.respar1 + data.respartri)
+                        vpp += aq.Element(i + data.respar1 + data.respartri) * vkap.Element(i + data.respar1 + data.respartri)
                         ppp += resVD(i + data.respar1 + data.respartri)
                     Next
                     ppp = vpp / ppp
@@ -364,7 +364,7 @@ Partial Public Class LevellingAdjustment
 
 
                 For i = 0 To data.respar - 1
-                    vkap.set_Element(i, vkapl(i))
+                    vkap.Element(i) = vkapl(i)
                 Next
 
                 data.resvkapl = vkapl
@@ -374,15 +374,15 @@ Partial Public Class LevellingAdjustment
                 Try
                     ' An exception while reading vy returns without calling GNSS(), and the
                     ' results stored above remain.
-                    If UsedGpsLevellingModel = 0 Then
-                        data.resGMODEL1 = vy.get_Element(0, 0)
-                    ElseIf UsedGpsLevellingModel = UsedGpsLevellingModel.TiltsOnly Then
-                        data.resGMODEL1 = vy.get_Element(0, 0)
-                        data.resGMODEL2 = vy.get_Element(1, 0)
+                    If ProjectOptions.UsedGpsLevellingModel = 0 Then
+                        data.resGMODEL1 = vy.Element(0, 0)
+                    ElseIf ProjectOptions.UsedGpsLevellingModel = NetistOptions.GpsLevellingModelType.TiltsOnly Then
+                        data.resGMODEL1 = vy.Element(0, 0)
+                        data.resGMODEL2 = vy.Element(1, 0)
                     Else
-                        data.resGMODEL1 = vy.get_Element(0, 0)
-                        data.resGMODEL2 = vy.get_Element(1, 0)
-                        data.resGMODEL3 = vy.get_Element(2, 0)
+                        data.resGMODEL1 = vy.Element(0, 0)
+                        data.resGMODEL2 = vy.Element(1, 0)
+                        data.resGMODEL3 = vy.Element(2, 0)
                     End If
                 Catch ex As Exception
                     Return
@@ -410,10 +410,10 @@ Partial Public Class LevellingAdjustment
                         If data.resdesmtype(i) = 1 And ariht(j) = i Then
                             data.resw(ariht(j)) = 0.000001
                             nn(ariht(j), ariht(j)) = CDbl(nn(ariht(j), ariht(j))) + 1 / (data.resw(ariht(j)) ^ 2)
-                            bkap0.set_Element(CInt(ariht(j)), CInt(ariht(j)), 1 / (data.resw(ariht(j)) ^ 2))
+                            bkap0.Element(CInt(ariht(j)), CInt(ariht(j))) = 1 / (data.resw(ariht(j)) ^ 2)
                         ElseIf data.resdesmtype(i) = 2 And ariht(j) = i Then
                             nn(ariht(j), ariht(j)) = CDbl(nn(ariht(j), ariht(j))) + 1 / (data.resw(ariht(j)) ^ 2)
-                            bkap0.set_Element(CInt(ariht(j)), CInt(ariht(j)), 1 / (data.resw(ariht(j)) ^ 2))
+                            bkap0.Element(CInt(ariht(j)), CInt(ariht(j))) = 1 / (data.resw(ariht(j)) ^ 2)
                         End If
                     Next
                 Next
@@ -467,32 +467,32 @@ Partial Public Class LevellingAdjustment
                 Next
                 data.resxa = xaprox
 
-                Dim Nyy As New Matrix(UsedGpsLevellingModel, UsedGpsLevellingModel)
-                Dim Nxy As New Matrix(data.resunk - 1, UsedGpsLevellingModel)
-                Dim uy As New Matrix(UsedGpsLevellingModel, 0)
-                Dim Bgps As New Matrix(data.respar - 1, UsedGpsLevellingModel)
-                Dim vy As New Matrix(UsedGpsLevellingModel, 0)
+                Dim Nyy As New Matrix(ProjectOptions.UsedGpsLevellingModel, ProjectOptions.UsedGpsLevellingModel)
+                Dim Nxy As New Matrix(data.resunk - 1, ProjectOptions.UsedGpsLevellingModel)
+                Dim uy As New Matrix(ProjectOptions.UsedGpsLevellingModel, 0)
+                Dim Bgps As New Matrix(data.respar - 1, ProjectOptions.UsedGpsLevellingModel)
+                Dim vy As New Matrix(ProjectOptions.UsedGpsLevellingModel, 0)
                 Dim healpd_v As New Matrix(data.resunk - 1, 0)
 
                 For i = 0 To data.resunk - 1
-                    healpd_v.set_Element(i, 0, healpd(i))
+                    healpd_v.Element(i, 0) = healpd(i)
                 Next
-                For i = 0 To UsedGpsLevellingModel
-                    For j = 0 To UsedGpsLevellingModel
-                        Nyy.set_Element(i, j, data.resNyy(i, j))
+                For i = 0 To ProjectOptions.UsedGpsLevellingModel
+                    For j = 0 To ProjectOptions.UsedGpsLevellingModel
+                        Nyy.Element(i, j) = data.resNyy(i, j)
                     Next
                 Next
                 For i = 0 To data.resunk - 1
-                    For j = 0 To UsedGpsLevellingModel
-                        Nxy.set_Element(i, j, data.resNxy(i, j))
+                    For j = 0 To ProjectOptions.UsedGpsLevellingModel
+                        Nxy.Element(i, j) = data.resNxy(i, j)
                     Next
                 Next
-                For i = 0 To UsedGpsLevellingModel
-                    uy.set_Element(i, 0, data.resuy(i))
+                For i = 0 To ProjectOptions.UsedGpsLevellingModel
+                    uy.Element(i, 0) = data.resuy(i)
                 Next
                 For i = 0 To data.respar - 1
-                    For j = 0 To UsedGpsLevellingModel
-                        Bgps.set_Element(i, j, data.resBgps(i, j))
+                    For j = 0 To ProjectOptions.UsedGpsLevellingModel
+                        Bgps.Element(i, j) = data.resBgps(i, j)
                     Next
                 Next
 
@@ -501,12 +501,12 @@ Partial Public Class LevellingAdjustment
                 Dim QuuGps As New Matrix(data.respar - 1, data.respar - 1)
                 Dim Identity As New Matrix(data.respar - 1, data.respar - 1)
                 For i = 0 To data.respar - 1
-                    Identity.set_Element(i, i, 1)
+                    Identity.Element(i, i) = 1
                 Next
                 Dim PGPS As New Matrix(data.respar - 1, data.respar - 1)
                 For i = 0 To data.respar - 1
                     For j = 0 To data.respar - 1
-                        PGPS.set_Element(i, j, data.resp(i, j))
+                        PGPS.Element(i, j) = data.resp(i, j)
                     Next
                 Next
                 QuuGps = Identity - (Bgps * (((Bgps.transpose * PGPS) * Bgps).CholeskyDecomposition(0.000000000000001).Inverse) * Bgps.transpose * PGPS)
@@ -524,7 +524,7 @@ Partial Public Class LevellingAdjustment
                     lg(i) = data.resb(i) - Bxs(i)
                 Next
                 For i = 0 To data.respar - 1
-                    vkap0.set_Element(i, lg(i))
+                    vkap0.Element(i) = lg(i)
                 Next
 
                 Dim vkap As New Vector(data.respar - 1)
@@ -534,7 +534,7 @@ Partial Public Class LevellingAdjustment
                 ' This works as in the single-point case, but each point in resple counts as one
                 ' constraint. For example 30 observations, 12 unknowns, 3 points and model value 2
                 ' give 30 - 12 + 3 - 2 - 1 = 18.
-                data.resf = data.respar - data.resunk + data.resple.Length - UsedGpsLevellingModel - 1
+                data.resf = data.respar - data.resunk + data.resple.Length - ProjectOptions.UsedGpsLevellingModel - 1
                 Dim So22kap As Double = a1 / data.resf
                 data.resskap22 = So22kap
 
@@ -547,7 +547,7 @@ Partial Public Class LevellingAdjustment
                 Dim CxFullm As New Matrix(data.resunk - 1, data.resunk - 1)
                 For i = 0 To data.resunk - 1
                     For j = 0 To data.resunk - 1
-                        CxFullm.set_Element(i, j, CxFull(i, j))
+                        CxFullm.Element(i, j) = CxFull(i, j)
                     Next
                 Next
                 data.CxFull = New Double(data.resunk - 1, data.resunk - 1) {}
@@ -567,26 +567,26 @@ Partial Public Class LevellingAdjustment
 
                 Dim vkapl(data.respar - 1), rescvl(data.respar - 1), rescyl(data.respar - 1) As Double
                 For i = 0 To data.respar - 1
-                    vkapl(i) = vkap.get_Element(i)
+                    vkapl(i) = vkap.Element(i)
                 Next
                 Dim AM As New Matrix(data.respar - 1, data.resunk - 1)
                 For i = 0 To data.respar - 1
                     For j = 0 To data.resunk - 1
-                        AM.set_Element(i, j, data.resa(i, j))
+                        AM.Element(i, j) = data.resa(i, j)
                     Next
                 Next
                 Dim Cxslust As New Matrix(data.respar - 1, data.respar - 1)
                 Cxslust = (So22kap * (Bgps * (((Bgps.transpose * PGPS) * Bgps).CholeskyDecomposition(0.000000000000001).Inverse) * Bgps.transpose) + (QuuGps * (AM * CxFullm * AM.transpose) * QuuGps.transpose))  'Sxsl formula (8)
 
                 For i = 0 To data.respar - 1
-                    rescyl(i) = Sqrt(CDbl(Cxslust.get_Element(i, i)))
+                    rescyl(i) = Sqrt(CDbl(Cxslust.Element(i, i)))
                 Next
                 Dim Cvslust As New Matrix(data.respar - 1, data.respar - 1)
                 Cvslust = So22kap * PGPS.CholeskyDecomposition(0.000000000000001).Inverse - Cxslust
 
                 Dim CVDOsl(data.respar - 1) As Double
                 For i = 0 To data.respar - 1
-                    CVDOsl(i) = Max(Cvslust.get_Element(i, i), 0)
+                    CVDOsl(i) = Max(Cvslust.Element(i, i), 0)
                     CVDOsl(i) = Sqrt(CVDOsl(i))
                 Next
 
@@ -618,7 +618,7 @@ Partial Public Class LevellingAdjustment
 
                 If data.respar1 > 0 Then
                     For i = 0 To data.respar1 - 1
-                        vppp = (aq.get_Element(i) * vkap.get_Element(i)) + vppp
+                        vppp = (aq.Element(i) * vkap.Element(i)) + vppp
                         ppaa = resVD(i) + ppaa
                     Next
                     ppaa = vppp / ppaa
@@ -627,7 +627,7 @@ Partial Public Class LevellingAdjustment
 
                 If data.respartri > 0 Then
                     For i = 0 To data.respartri - 1
-                        vpa += aq.get_Element(i + data.respar1) * vkap.get_Element(i + data.respar1)
+                        vpa += aq.Element(i + data.respar1) * vkap.Element(i + data.respar1)
                         paa += resVD(i + data.respar1)
                     Next
                     paa = vpa / paa
@@ -636,7 +636,7 @@ Partial Public Class LevellingAdjustment
 
                 If data.respargps > 0 Then
                     For i = 0 To data.respargps - 1
-                        vpp += aq.get_Element(i + data.respar1 + data.respartri) * vkap.get_Element(i + data.respar1 + data.respartri)
+                        vpp += aq.Element(i + data.respar1 + data.respartri) * vkap.Element(i + data.respar1 + data.respartri)
                         ppp += resVD(i + data.respar1 + data.respartri)
                     Next
                     ppp = vpp / ppp
@@ -655,12 +655,12 @@ Partial Public Class LevellingAdjustment
 
                     For i = 0 To data.resunk - 1
                         For j = 0 To data.resunk - 1
-                            Cxcd.set_Element(i, j, payl(i, j))
+                            Cxcd.Element(i, j) = payl(i, j)
                         Next
                     Next
                     For i = 0 To data.resunk - 1
                         For j = 0 To data.resunk - 1
-                            b20.set_Element(i, j, data.resN(i, j))
+                            b20.Element(i, j) = data.resN(i, j)
                         Next
                     Next
                     Cxcy = (Cxcd * b20 * Cxcd)
@@ -669,10 +669,10 @@ Partial Public Class LevellingAdjustment
                     Cxc = So22kap * Cxc
 
                     For i = 0 To data.resunk - 1
-                        Cxcy.set_Element(i, i, Max(Cxcy.get_Element(i, i), 0))
-                        Cxc.set_Element(i, i, Max(Cxc.get_Element(i, i), 0))
-                        Cxcydiagon(i) = Round(Sqrt(CDbl(Cxcy.get_Element(i, i))), 4)
-                        Cxcdiagon(i) = Round(Sqrt(CDbl(Cxc.get_Element(i, i))), 4)
+                        Cxcy.Element(i, i) = Max(Cxcy.Element(i, i), 0)
+                        Cxc.Element(i, i) = Max(Cxc.Element(i, i), 0)
+                        Cxcydiagon(i) = Round(Sqrt(CDbl(Cxcy.Element(i, i))), 4)
+                        Cxcdiagon(i) = Round(Sqrt(CDbl(Cxc.Element(i, i))), 4)
                     Next
 
                     data.resCxobs = Cxcydiagon
@@ -687,12 +687,12 @@ Partial Public Class LevellingAdjustment
 
                     For i = 0 To data.resunk - 1
                         For j = 0 To data.resunk - 1
-                            Cxcd.set_Element(i, j, payl(i, j))
+                            Cxcd.Element(i, j) = payl(i, j)
                         Next
                     Next
                     For i = 0 To data.resunk - 1
                         For j = 0 To data.resunk - 1
-                            b20.set_Element(i, j, data.resN(i, j))
+                            b20.Element(i, j) = data.resN(i, j)
                         Next
                     Next
 
@@ -714,10 +714,10 @@ Partial Public Class LevellingAdjustment
                     Cxc = So22kap * Cxc
                     Dim Cxcydiagon(data.resunk - 1), Cxcdiagon(data.resunk - 1) As Double
                     For i = 0 To data.resunk - 1
-                        Cxcy.set_Element(i, i, Max(Cxcy.get_Element(i, i), 0))
-                        Cxc.set_Element(i, i, Max(Cxc.get_Element(i, i), 0))
-                        Cxcydiagon(i) = Round(Sqrt(CDbl(Cxcy.get_Element(i, i))), 4)
-                        Cxcdiagon(i) = Round(Sqrt(CDbl(Cxc.get_Element(i, i))), 4)
+                        Cxcy.Element(i, i) = Max(Cxcy.Element(i, i), 0)
+                        Cxc.Element(i, i) = Max(Cxc.Element(i, i), 0)
+                        Cxcydiagon(i) = Round(Sqrt(CDbl(Cxcy.Element(i, i))), 4)
+                        Cxcdiagon(i) = Round(Sqrt(CDbl(Cxc.Element(i, i))), 4)
                     Next
                     data.resCxobs = Cxcydiagon
                     data.resCxc = Cxcdiagon
@@ -729,22 +729,22 @@ Partial Public Class LevellingAdjustment
                 data.resxa = xaprox
 
                 For i = 0 To data.respar - 1
-                    vkap.set_Element(i, vkapl(i))
+                    vkap.Element(i) = vkapl(i)
                 Next
 
                 data.resvkapl = vkapl
                 data.rescvl = rescvl
                 data.rescyl = rescyl
                 Try
-                    If UsedGpsLevellingModel = 0 Then
-                        data.resGMODEL1 = vy.get_Element(0, 0)
-                    ElseIf UsedGpsLevellingModel = UsedGpsLevellingModel.TiltsOnly Then
-                        data.resGMODEL1 = vy.get_Element(0, 0)
-                        data.resGMODEL2 = vy.get_Element(1, 0)
+                    If ProjectOptions.UsedGpsLevellingModel = 0 Then
+                        data.resGMODEL1 = vy.Element(0, 0)
+                    ElseIf ProjectOptions.UsedGpsLevellingModel = NetistOptions.GpsLevellingModelType.TiltsOnly Then
+                        data.resGMODEL1 = vy.Element(0, 0)
+                        data.resGMODEL2 = vy.Element(1, 0)
                     Else
-                        data.resGMODEL1 = vy.get_Element(0, 0)
-                        data.resGMODEL2 = vy.get_Element(1, 0)
-                        data.resGMODEL3 = vy.get_Element(2, 0)
+                        data.resGMODEL1 = vy.Element(0, 0)
+                        data.resGMODEL2 = vy.Element(1, 0)
+                        data.resGMODEL3 = vy.Element(2, 0)
                     End If
                 Catch ex As Exception
                     Return

@@ -22,7 +22,7 @@ Partial Public Class LevellingAdjustment
         ' Levelling weight: with a weight vector, resL is the line length and the weight is
         ' 1/(accuracy² · L), e.g. accuracy 2 and L 3 give 1/12; with standard deviations, resL is
         ' the deviation itself and the weight is 1/sd².
-        If ProjectOptions.UsedLevellingSdType = NetistOptions.LevellingWeightType.WeightVector Then
+        If ProjectOptions.UsedLevellingSdType = NetistOptions.LevellingWeightType.Length Then
             For i As Integer = 0 To data.respar1 - 1
                 aVcEb(i, i) = 1 / ((ProjectOptions.LevellingAccuracy ^ 2) * data.resL(i))
             Next

@@ -115,7 +115,7 @@ Public Class MainFormV2
         Dim newProject As INetistProject
         ' Any project type other than Dodos opens as a GeoProject.
         Select Case newNetistOptions.NetistProjectType
-            Case NetistOptions.ProjectType.Dodos
+            Case NetistOptions.ProjectType.Vertical
                 newProject = New DodosProject(filePath, Me, newNetistOptions)
             Case Else
                 newProject = New GeoProject(filePath, Me, newNetistOptions)

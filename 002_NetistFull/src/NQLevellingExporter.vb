@@ -84,7 +84,7 @@ Public Class NQLevellingExporter
 
     Private Sub FillSpiritLevelling()
         Dim slTab As NetistDb.LevellingSetTable = _prj.DatabaseData.SpiritLevelling
-        Dim stationTab As NetistDb.Station1DTable = _prj.DatabaseData.Stations
+        Dim stationTab As NetistDb.Stations1DTable = _prj.DatabaseData.Stations
         ' Only rows flagged selected and not deleted take part. With no rows, ReDim to −1 gives
         ' empty arrays and the loop does not run.
         Dim slRows As ICollection(Of NetistDb.LevellingSetRow) = slTab.Select(slTab.ColumnSelected.ColumnName + "=1", "", DataViewRowState.CurrentRows)
@@ -105,7 +105,7 @@ Public Class NQLevellingExporter
     End Sub
     Private Sub FillTrigonometricLevelling()
         Dim tlTab As NetistDb.TotalStationSetTable = _prj.DatabaseData.TrigLevelling
-        Dim stationTab As NetistDb.Station1DTable = _prj.DatabaseData.Stations
+        Dim stationTab As NetistDb.Stations1DTable = _prj.DatabaseData.Stations
         Dim tlRows As ICollection(Of NetistDb.TotalStationSetRow) = tlTab.Select(tlTab.ColumnSelected.ColumnName + "=1", "", DataViewRowState.CurrentRows)
         data.respartri = tlRows.Count
         ReDim data.ress11(tlRows.Count - 1)
@@ -129,7 +129,7 @@ Public Class NQLevellingExporter
     End Sub
     Private Sub FillGpsLevelling()
         Dim glTab As NetistDb.GpsLevellingSetTable = _prj.DatabaseData.GpsLevelling
-        Dim stationTab As NetistDb.Station1DTable = _prj.DatabaseData.Stations
+        Dim stationTab As NetistDb.Stations1DTable = _prj.DatabaseData.Stations
         Dim glRows As ICollection(Of NetistDb.GpsLevellingSetRow) = glTab.Select(glTab.ColumnSelected.ColumnName + "=1", "", DataViewRowState.CurrentRows)
         data.respargps = glRows.Count
         ReDim data.resS1gps(glRows.Count - 1)
@@ -558,7 +558,7 @@ Public Class NQLevellingExporter
             lp = lp + data.reslamda1(i) + data.reslamda2(i)
         Next
         lp = (lp / 2) * data.respargps
-        If ProjectOptions.UsedGpsLevellingModel = NetistOptions.GpsLevellingModelType.Shift Then
+        If ProjectOptions.UsedGpsLevellingModel = NetistOptions.GpsLevellingModelType.ScaleOnly Then
             ' Only rows of the GPS block get model coefficients; spirit and trigonometric rows
             ' stay zero, so the model parameters touch GPS observations only.
             For i = data.respartri + data.respar1 To data.respar - 1

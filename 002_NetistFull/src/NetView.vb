@@ -64,7 +64,7 @@ Public Class NetView
         ' Above 200 lines, painting keeps HighSpeed smoothing even when idle.
         tooManyobservations = (ObservationLines.Count > 200)
         If extends Then
-            If usedCoordType = NetistOptions.CoordinateType.NonProjected Then
+            If usedCoordType = NetistOptions.CoordinateType.Geodetic Then
                 NonProjectedCoordinatesInput()
             End If
             DrawExtends(False)

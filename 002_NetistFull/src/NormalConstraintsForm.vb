@@ -7,7 +7,7 @@ Imports MLabels = MatLibO.Matrix.Labels
 Public Class NormalConstraintsForm
 
     Private proc As Adjustment.AdjustmentProcess
-    Private usedCoords As Global.NetistOptions.CoordinateType
+    Private usedCoords As NetistOptions.CoordinateType
     Public Sub New(ByVal process As Adjustment.AdjustmentProcess, ByVal prj As GeoProject)
         InitializeComponent()
         proc = process
@@ -18,14 +18,14 @@ Public Class NormalConstraintsForm
     Private Sub NormalConstraints_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         With proc.ProcessData
             Select Case Me.usedCoords
-                Case Global.NetistOptions.CoordinateType.Geodetic
+                Case NetistOptions.CoordinateType.Geodetic
                     Me.colCoord1.Text = "Latitude"
                     ' The Tag carries the component that btn_ok passes to the constraint for this
                     ' column.
                     Me.colCoord1.Tag = Adjustment.CoordinateObservation.Component.Latitude
                     Me.colCoord2.Text = "Longitude"
                     Me.colCoord2.Tag = Adjustment.CoordinateObservation.Component.Longitude
-                Case Global.NetistOptions.CoordinateType.Projected
+                Case NetistOptions.CoordinateType.Projected
                     Me.colCoord1.Text = "Easting"
                     Me.colCoord1.Tag = Adjustment.CoordinateObservation.Component.Easting
                     Me.colCoord2.Text = "Northing"

@@ -220,7 +220,7 @@ Public Class OptionsForm
 
         Dim xProjection As XElement
         xProjection = XmlFilesPE.GetElementDirectly(cmb_usedProjection.SelectedItem.ToString, XmlFilesPE.DataType.Projections)
-        Dim proj As XProjection = XProjection.CreateXmlProjection(xProjection)
+        Dim proj As XProjection = XmlNetistFiles.XProjection.CreateXmlProjection(xProjection)
         _nOpt.UsedProjection = proj
 
         ' The conversion runs only after the ellipsoid and projection above are stored, because

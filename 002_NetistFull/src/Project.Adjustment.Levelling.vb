@@ -15,7 +15,7 @@ Partial Public Class LevellingAdjustment
         ' Any other type leaves residentdesm at its default.
         If type = INetistProject.AdjustmentType.Inner Then
             data.residentdesm = 3
-        ElseIf type = INetistProject.AdjustmentType.Free Then
+        ElseIf type = INetistProject.AdjustmentType.Normal Then
             data.residentdesm = 1
         ElseIf type = INetistProject.AdjustmentType.SemiInner Then
             data.residentdesm = 4
@@ -69,7 +69,7 @@ Partial Public Class LevellingAdjustment
         End If
         'Αποτελέσματα διόρθωσης
         Dim cofactl(data.respar1 - 1, data.respar1 - 1) As Double
-        If ProjectOptions.UsedLevellingSdType = NetistOptions.LevellingWeightType.PerKmMmPerSqrtKm Then
+        If ProjectOptions.UsedLevellingSdType = NetistOptions.LevellingWeightType.Length Then
             For i As Integer = 0 To data.respar1 - 1
                 ' The weight is 1 / (σ²·L). For example, σ = 2 mm/√km over L = 4 km gives 1/16.
                 ' Any other weight type leaves these weights at zero.

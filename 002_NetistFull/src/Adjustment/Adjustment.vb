@@ -166,7 +166,7 @@ Public Class Data
         ' observation.
         Dim n_observations As Integer = gs.Sum(
             Function(x)
-                If x.Key = Observation.Type.None Then
+                If x.Key = Observation.Type.CoordinateObservation Then
                     Return 0
                 ElseIf x.Key = Observation.Type.GpsBaseline Then
                     Return 3 * x.Value.ObsCount
@@ -639,11 +639,11 @@ Public Class NormalEquations
         Dim ncount As Integer
 
         Select Case dimension
-            Case NetistFull.Dimension.Vertical
+            Case Dimension.Vertical
                 ncount = 1 * data.Stations.Count - 1
-            Case NetistFull.Dimension.Geodetic2D, NetistFull.Dimension.Projected2D
+            Case Dimension.Geodetic2D, Dimension.Projected2D
                 ncount = 2 * data.Stations.Count - 1
-            Case NetistFull.Dimension.Geodetic3D
+            Case Dimension.Geodetic3D
                 ncount = 3 * data.Stations.Count - 1
         End Select
 
@@ -864,9 +864,9 @@ Public Class NormalEquations
         ' unknowns counted in CheckIfAdjustable.
         With data.NuissanceGPSParameters
             .LocalScale = ugg.Element(0)
-            .Item(0) = ugg.Element(1)
-            .Item(1) = ugg.Element(2)
-            .Item(2) = ugg.Element(3)
+            .LocalRotation(0) = ugg.Element(1)
+            .LocalRotation(1) = ugg.Element(2)
+            .LocalRotation(2) = ugg.Element(3)
         End With
 
 

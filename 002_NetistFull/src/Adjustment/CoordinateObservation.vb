@@ -121,10 +121,10 @@ Public Class CoordinateObservation
         _resValue -= NQ.uxx.Element(index)
 
         'Statistics
-        data.Observations(_type).Redundancy += Redundancy
+        data.Observations.Stats(_type).Redundancy += Redundancy
         ' Adds v²/σ². Redundancy above reads _adjVariance, so these steps must follow its
         ' assignment.
-        data.Observations(_type).LeastSquares += (_resValue ^ 2) / (_obsSd ^ 2)
+        data.Observations.Stats(_type).LeastSquares += (_resValue ^ 2) / (_obsSd ^ 2)
 
     End Sub
 

@@ -29,12 +29,12 @@ Public Class Ellipse
             _azimuth = 0
         End If
     End Sub
-    Public Function ConstructEllipseView() As Adjustment.EllipseView
+    Public Function ConstructEllipseView() As EllipseView
         Dim newa = If(Double.IsNaN(_semiA) Or Double.IsInfinity(_semiA), 0F, CType(_semiA, Single))
         Dim newb = If(Double.IsNaN(_semiB) Or Double.IsInfinity(_semiB), 0F, CType(_semiB, Single))
         ' CType rounds the azimuth to whole degrees. NaN or infinite axes are shown as 0.
         Dim az = CType(_azimuth * 180 / Math.PI, Integer)
-        Dim View As New Adjustment.EllipseView(newa, newb, az)
+        Dim View As New EllipseView(newa, newb, az)
         Return View
     End Function
     ''' <summary>

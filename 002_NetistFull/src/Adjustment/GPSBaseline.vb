@@ -289,11 +289,11 @@ Public Class GPSBaseline
         If gpsParamsEstimated Then res.SubtractSame(dG * NQ.ugg)
         _resValue = res.Data
         Dim obs As Matrix = GetVarianceAsMatrix(_obsVariance, True)
-        data.Observations(_type).LeastSquares += _
+        data.Observations.Stats(_type).LeastSquares += _
         res.Transpose * obs * res
         ' Redundancy reads _adjVariance and the inverse weight, so it must follow the assignment
         ' above.
-        data.Observations(_type).Redundancy += Redundancy
+        data.Observations.Stats(_type).Redundancy += Redundancy
 
     End Sub
 

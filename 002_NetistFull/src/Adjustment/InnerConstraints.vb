@@ -119,7 +119,7 @@ Public Class InnerConstraints : Inherits NetworkConstraints
         ' Geodetic stations are averaged in geocentric cartesian coordinates, so the center is a
         ' mean 3D position, not a point on the ellipsoid. For other dimensions _netCenter is left
         ' as it was. With no stations the 3D mean is 0/0, i.e. NaN, and the 2D Average throws.
-        If _dim = TaskPacket.Dimension.Geodetic2D Or _dim = TaskPacket.Dimension.Geodetic3D Then
+        If _dim = Dimension.Geodetic2D Or _dim = Dimension.Geodetic3D Then
             _netCenter = {0, 0, 0}
             For Each stat As Station In stations
                 Dim coord As Double() = stat.Coordinates
@@ -148,7 +148,7 @@ Public Class InnerConstraints : Inherits NetworkConstraints
         ' there but is still rejected here.
         Dim coords As Double() = s.Coordinates
         Dim reducedCoords() As Double
-        If _dim = TaskPacket.Dimension.Geodetic3D Then
+        If _dim = Dimension.Geodetic3D Then
             reducedCoords = GeodeticFunctions.GeodeticToGeocentric(coords(0), coords(1), coords(2), _ell)
             reducedCoords(0) -= _netCenter(0)
             reducedCoords(1) -= _netCenter(1)
@@ -483,20 +483,20 @@ Public Class InnerConstraints : Inherits NetworkConstraints
     ''' The center is recomputed from all stations on every call, before any reduction. Every
     ''' dimension except Projected2D takes the 3D route.
     ''' </summary>
-    Public Overrides Sub ApplyConstraintsToNormalEquations(nqs As NormalEquations, data As Data, dimensions As TaskPacket.Dimension)
+    Public Overrides Sub ApplyConstraintsToNormalEquations(nqs As NormalEquations, data As Data, dimensions As Dimension)
         Dim stations As ICollection(Of Station) = data.Stations.Values
         GetNetworkCenter(stations)
-        If dimensions = TaskPacket.Dimension.Projected2D Then
+        If dimensions = Dimension.Projected2D Then
             ApplyConstraintsIn2DProjected(nqs, stations)
         Else
             ApplyConstraintsIn3DGeodetic(nqs, stations)
         End If
     End Sub
-    Public Overrides Sub StoreAdjustedDatumNoise(nqs As NormalEquations, data As Data, dimension As TaskPacket.Dimension, scaler As Double)
+    Public Overrides Sub StoreAdjustedDatumNoise(nqs As NormalEquations, data As Data, dimension As Dimension, scaler As Double)
         GetStationsDatumNoise(nqs, data, data.Stations.Values, scaler)
     End Sub
 
-    Public Overrides Sub GetMinimumConstraints(data As Data, dimension As TaskPacket.Dimension)
+    Public Overrides Sub GetMinimumConstraints(data As Data, dimension As Dimension)
         Throw New ArgumentException("Not yet written")
     End Sub
 
@@ -537,7 +537,7 @@ Public Class InnerConstraints : Inherits NetworkConstraints
     ''' </summary>
     ''' <returns>If they are not a minimum the method returns true else they return false</returns>
     ''' <remarks></remarks>
-    Default Public Overrides ReadOnly Property IsMinimum(data As Data, dimension As TaskPacket.Dimension) As Boolean
+    Default Public Overrides ReadOnly Property IsMinimum(data As Data, dimension As Dimension) As Boolean
         Get
             ' True only when the rank deficiency has more entries than the set constraints; an
             ' equal count gives False.
@@ -611,16 +611,16 @@ Public Class PartialInnerConstraints : Inherits InnerConstraints
 
     End Sub
 
-    Public Overrides Sub ApplyConstraintsToNormalEquations(nqs As NormalEquations, data As Data, dimensions As TaskPacket.Dimension)
+    Public Overrides Sub ApplyConstraintsToNormalEquations(nqs As NormalEquations, data As Data, dimensions As Dimension)
         GetNetworkCenter(_cs)
-        If dimensions = TaskPacket.Dimension.Projected2D Then
+        If dimensions = Dimension.Projected2D Then
             ApplyConstraintsIn2DProjected(nqs, _cs)
         Else
             ApplyConstraintsIn3DGeodetic(nqs, _cs)
         End If
     End Sub
 
-    Public Overrides Sub StoreAdjustedDatumNoise(nqs As NormalEquations, data As Data, dimension As TaskPacket.Dimension, scaler As Double)
+    Public Overrides Sub StoreAdjustedDatumNoise(nqs As NormalEquations, data As Data, dimension As Dimension, scaler As Double)
         GetStationsDatumNoise(nqs, data, _cs, scaler)
     End Sub
 

@@ -506,9 +506,9 @@ Namespace Adjustment
             Dim _DoF As Integer
             Dim coefValues() As Double
             Select Case dimension
-                ' Pedestrian contributes nothing; for any dimension not listed here coefValues
+                ' Vertical contributes nothing; for any dimension not listed here coefValues
                 ' stays Nothing.
-                Case Adjustment.Dimension.Pedestrian : Exit Sub
+                Case Adjustment.Dimension.Vertical : Exit Sub
                 Case Adjustment.Dimension.Geodetic3D : _DoF = 3 : coefValues = Me.GeodeticLinearization(data)
                 Case Adjustment.Dimension.Geodetic2D : _DoF = 2 : coefValues = Me.GeodeticLinearization(data)
                 Case Adjustment.Dimension.Projected2D : _DoF = 2 : coefValues = Me.PlanarLinearization(data)
@@ -547,7 +547,7 @@ Namespace Adjustment
             Dim _DoF As Integer
             Dim coefValues() As Double
             Select Case dimension
-                Case Adjustment.Dimension.Pedestrian : Exit Sub
+                Case Adjustment.Dimension.Vertical : Exit Sub
                 ' Coefficients only, so _resValue keeps the misclosure from
                 ' ContributeToNormalEquations until the helper subtracts A·dx.
                 Case Adjustment.Dimension.Geodetic3D : _DoF = 3 : coefValues = Me.GeodeticLinearization(data, True)

@@ -53,7 +53,7 @@ Namespace COGO
                 ' Every unknown station starts in both sets. A phase removes it only from the set
                 ' it solved.
                 For Each st As KeyValuePair(Of Integer, Station) In data.Stations
-                    If st.Value.StationState = NetistOptions.StationState.Unknown Then
+                    If st.Value.StationState = Station.State.NewStation Then
                         unknownSts2D.Add(st.Key)
                         unknownSts1D.Add(st.Key)
                     End If
@@ -99,7 +99,7 @@ Namespace COGO
                 data.Observations.Clear()
                 ' After this block, Coordinates hold latitude and longitude in degrees plus
                 ' ellipsoid height, not northing and easting.
-                If prj.ProjectOptions.UsedCoordinateType = NetistOptions.CoordinateType.ProjectedCoord Then
+                If prj.ProjectOptions.UsedCoordinateType = NetistOptions.CoordinateType.Projected Then
                     For Each st As Station In data.Stations.Values
                         Dim geo As GeodeticCoord = New ProjectedCoord(st.Coordinates(0), st.Coordinates(1), st.Coordinates(2)).Convert(data.ProjectionFormula)
                         st.Coordinates(0) = geo.Latitude(GeodeticCoord.Unit.Degrees)

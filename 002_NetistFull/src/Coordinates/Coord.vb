@@ -124,7 +124,7 @@ Namespace Coordinates
         ''' Returns the latitude in degrees-minutes-seconds format.
         ''' </summary>
         ''' <param name="secDigits">Number of digits after the decimal point.</param>
-        Public ReadOnly Property LatitudeDMS(ByVal secDigits As Integer) As String
+        Public ReadOnly Property LatitudeDMS(Optional ByVal secDigits As Integer = 4) As String
             Get
                 ' Deg2Dms receives decimal degrees, not radians.
                 Return Degree.Deg2Dms(Latitude(Unit.Degrees), secDigits)
@@ -135,7 +135,7 @@ Namespace Coordinates
         ''' Returns the longitude in degrees-minutes-seconds format.
         ''' </summary>
         ''' <param name="secDigits">Number of digits after the decimal point.</param>
-        Public ReadOnly Property LongitudeDMS(ByVal secDigits As Integer) As String
+        Public ReadOnly Property LongitudeDMS(Optional ByVal secDigits As Integer = 4) As String
             Get
                 Return Degree.Deg2Dms(Longitude(Unit.Degrees), secDigits)
             End Get

@@ -571,11 +571,11 @@ Partial Friend Class AdjustmentResults
 
         ' The sheet is released before the workbook is closed, and Excel is quit before its own
         ' reference is released. That lets the Excel process end.
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(wSheet)
+        If System.Runtime.InteropServices.Marshal.IsComObject(wSheet) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(wSheet)
         wBook.Close()
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(wBook)
+        If System.Runtime.InteropServices.Marshal.IsComObject(wBook) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(wBook)
         App.Quit()
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(App)
+        If System.Runtime.InteropServices.Marshal.IsComObject(App) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(App)
 
     End Sub
 #End Region

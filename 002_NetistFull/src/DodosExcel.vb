@@ -70,15 +70,15 @@ Public Class DodosExcel
                 Finally
                     ' Each COM object is released, the workbook closed and Excel quit, so the
                     ' Excel process can end even after a failure.
-                    If xlr IsNot Nothing Then Runtime.InteropServices.Marshal.ReleaseComObject(xlr)
-                    If xlws IsNot Nothing Then Runtime.InteropServices.Marshal.ReleaseComObject(xlws)
+                    If xlr IsNot Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(xlr) Then Runtime.InteropServices.Marshal.ReleaseComObject(xlr)
+                    If xlws IsNot Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(xlws) Then Runtime.InteropServices.Marshal.ReleaseComObject(xlws)
                     If xlwb IsNot Nothing Then
                         xlwb.Close()
-                        Runtime.InteropServices.Marshal.ReleaseComObject(xlwb)
+                        If Runtime.InteropServices.Marshal.IsComObject(xlwb) Then Runtime.InteropServices.Marshal.ReleaseComObject(xlwb)
                     End If
                     If xlapp IsNot Nothing Then
                         xlapp.Quit()
-                        Runtime.InteropServices.Marshal.ReleaseComObject(xlapp)
+                        If Runtime.InteropServices.Marshal.IsComObject(xlapp) Then Runtime.InteropServices.Marshal.ReleaseComObject(xlapp)
                     End If
                     prj.ProgressBarValue(100)
                     prj.ProgressBarVisible(False)

@@ -86,14 +86,14 @@ Public Class ExcelTemplates
 
         book.SaveAs(filename)
 
-        Runtime.InteropServices.Marshal.ReleaseComObject(sheet1)
+        If Runtime.InteropServices.Marshal.IsComObject(sheet1) Then Runtime.InteropServices.Marshal.ReleaseComObject(sheet1)
         ' Saving first lets Close run without a prompt. Each object is released only after its
         ' last call, because a released wrapper cannot be called.
         book.Close()
-        Runtime.InteropServices.Marshal.ReleaseComObject(book)
+        If Runtime.InteropServices.Marshal.IsComObject(book) Then Runtime.InteropServices.Marshal.ReleaseComObject(book)
         ' Quit ends the hidden Excel process started above.
         app.Quit()
-        Runtime.InteropServices.Marshal.ReleaseComObject(app)
+        If Runtime.InteropServices.Marshal.IsComObject(app) Then Runtime.InteropServices.Marshal.ReleaseComObject(app)
     End Sub
 
     ''' <summary>
@@ -219,11 +219,11 @@ Public Class ExcelTemplates
 
         book.SaveAs(filename)
 
-        Runtime.InteropServices.Marshal.ReleaseComObject(sheet1)
+        If Runtime.InteropServices.Marshal.IsComObject(sheet1) Then Runtime.InteropServices.Marshal.ReleaseComObject(sheet1)
         book.Close()
-        Runtime.InteropServices.Marshal.ReleaseComObject(book)
+        If Runtime.InteropServices.Marshal.IsComObject(book) Then Runtime.InteropServices.Marshal.ReleaseComObject(book)
         app.Quit()
-        Runtime.InteropServices.Marshal.ReleaseComObject(app)
+        If Runtime.InteropServices.Marshal.IsComObject(app) Then Runtime.InteropServices.Marshal.ReleaseComObject(app)
     End Sub
 
 End Class

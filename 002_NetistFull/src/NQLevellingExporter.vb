@@ -436,11 +436,11 @@ Public Class NQLevellingExporter
         oBook.SaveAs(Filename)
         ' COM objects are released and Excel quit after saving so no Excel process is left
         ' running.
-        Marshal.ReleaseComObject(oSheets)
+        If Marshal.IsComObject(oSheets) Then Marshal.ReleaseComObject(oSheets)
         oBook.Close()
-        Marshal.ReleaseComObject(oBook)
+        If Marshal.IsComObject(oBook) Then Marshal.ReleaseComObject(oBook)
         oExcel.Quit()
-        Marshal.ReleaseComObject(oExcel)
+        If Marshal.IsComObject(oExcel) Then Marshal.ReleaseComObject(oExcel)
 
     End Sub
 

@@ -112,12 +112,12 @@ Public Class SelledorExcel
                 Finally
                     ' Releases the COM references and quits the Excel instance started above.
                     ' Without this the hidden Excel process can stay alive after the import.
-                    Marshal.ReleaseComObject(rng)
-                    Marshal.ReleaseComObject(sht)
-                    book.Close()
-                    Marshal.ReleaseComObject(book)
-                    app.Quit()
-                    Marshal.ReleaseComObject(app)
+                    If rng IsNot Nothing AndAlso Marshal.IsComObject(rng) Then Marshal.ReleaseComObject(rng)
+                    If sht IsNot Nothing AndAlso Marshal.IsComObject(sht) Then Marshal.ReleaseComObject(sht)
+                    If book IsNot Nothing Then book.Close()
+                    If book IsNot Nothing AndAlso Marshal.IsComObject(book) Then Marshal.ReleaseComObject(book)
+                    If app IsNot Nothing Then app.Quit()
+                    If app IsNot Nothing AndAlso Marshal.IsComObject(app) Then Marshal.ReleaseComObject(app)
                 End Try
 
                 ' A nonzero length converts to True, so a single logged row is enough to offer the

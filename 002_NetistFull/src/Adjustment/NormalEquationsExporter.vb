@@ -160,11 +160,11 @@ Namespace Adjustment
             Excelbook.SaveAs(filename)
             ' Close and Quit are called through these COM objects, so each runs before that
             ' object's reference is released.
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(XLSheet)
+            If System.Runtime.InteropServices.Marshal.IsComObject(XLSheet) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(XLSheet)
             Excelbook.Close()
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(Excelbook)
+            If System.Runtime.InteropServices.Marshal.IsComObject(Excelbook) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(Excelbook)
             ExcelObj.Quit()
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(ExcelObj)
+            If System.Runtime.InteropServices.Marshal.IsComObject(ExcelObj) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(ExcelObj)
         End Sub
 
         Public Sub WriteInverseNQsToExcel(ByVal filename As String)
@@ -217,11 +217,11 @@ Namespace Adjustment
             Next
 
             Excelbook.SaveAs(filename)
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(XLSheet)
+            If System.Runtime.InteropServices.Marshal.IsComObject(XLSheet) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(XLSheet)
             Excelbook.Close()
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(Excelbook)
+            If System.Runtime.InteropServices.Marshal.IsComObject(Excelbook) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(Excelbook)
             ExcelObj.Quit()
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(ExcelObj)
+            If System.Runtime.InteropServices.Marshal.IsComObject(ExcelObj) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(ExcelObj)
         End Sub
 
         Private Sub WriteStations(ByVal sw As System.IO.StreamWriter)

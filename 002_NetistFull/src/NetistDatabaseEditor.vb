@@ -122,7 +122,7 @@ Public Class NetistDatabaseEditor
 
         Using conn As New SQLiteConnection(connString)
             conn.Open()
-            Using adapter = t.BuildDatabaseAdapter(conn,, False)
+            Using adapter = t.BuildDatabaseAdapter(conn, Nothing, False)
                 adapter.Fill(CType(t, DataTable))
             End Using
             conn.Close()
@@ -169,7 +169,7 @@ Public Class NetistDatabaseEditor
         Using conn As New SQLiteConnection(connString)
             conn.Open()
             For Each t As DataTable In ds.Tables
-                Using adapter = CType(t, NetistDb.INetistTable).BuildDatabaseAdapter(conn,, False)
+                Using adapter = CType(t, NetistDb.INetistTable).BuildDatabaseAdapter(conn, Nothing, False)
                     adapter.Fill(t)
                 End Using
             Next
@@ -362,13 +362,13 @@ Public Class NetistDatabaseEditor
                     target = CInt(reader("TARGET"))
                     type = CInt(reader("TYPE"))
                     ' Types below 3 get colour value 0, type 3 is drawn as a GPS vector, and
-                    ' anything above 3 is drawn as a classic observation.
+                    ' anything above 3 (levelling) in the levelling colour.
                     If type < 3 Then
                         obsType = 0
                     ElseIf type = 3 Then
-                        obsType = ConnectionLine.ObservationColour.GpsVectorLine
+                        obsType = ConnectionLine.ObservationColour.Gps
                     Else
-                        obsType = ConnectionLine.ObservationColour.ClassicObsLine
+                        obsType = ConnectionLine.ObservationColour.Levelling
                     End If
                     obsLine = New ConnectionLine(at, target, obsType)
 

@@ -212,7 +212,7 @@ Public Class StationsTable
         ' Height, geoid and deflection columns appear only for geodetic or local 3D projects.
         ' Otherwise the grid shows name, type and the two plane coordinates.
         If opts.NetistProjectType = NetistOptions.ProjectType.Geodetic Or opts.NetistProjectType = NetistOptions.ProjectType.Local3d Then
-            If opts.HeightMode = NetistOptions.HeightsMode.Geodetic Then
+            If opts.HeightMode = NetistOptions.HeightType.Ellipsoidal Then
                 heightDesc = "Ellipsoidal Height"
             Else
                 heightDesc = "Orthometric Height"

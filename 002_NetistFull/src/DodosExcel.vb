@@ -95,7 +95,6 @@ Public Class DodosExcel
                     MessageBox.Show("Import completed successfully", "Excel File Import",
                                     MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End If
-                prj.nv_ProgressBar.Dispose()
 
             End If
         End Using
@@ -260,7 +259,7 @@ Public Class DodosExcel
                         ErrorLog.AppendLine("")
                         Continue For
                     End If
-                    If heightSd = 0 Then heightSd = ds.Stations.ColumnHeightSd.DefaultValue
+                    If heightSd = 0 Then heightSd = ds.SpiritLevelling.ColumnLevellingSd.DefaultValue
                     If range.cells(i, 4).value < 0 Then
                         ErrorLog.Append("Error in Ws(1), Excel line " & i + 1 & ".")
                         ErrorLog.AppendLine("")

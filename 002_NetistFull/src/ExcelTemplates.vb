@@ -153,7 +153,7 @@ Public Class ExcelTemplates
                 .cells(2, 7) = "Qxy (m^2)"
                 .cells(2, 8) = "Qxz (m^2)"
                 .cells(2, 9) = "Qyy (m^2)"
-                .cells(2, 10) = "Qy (m^2)"
+                .cells(2, 10) = "Qyz (m^2)"
                 .cells(2, 11) = "Qzz (m^2)"
             End If
         End With

@@ -39,7 +39,6 @@ Public Class AddNewProject
         filePath = String.Format("{0}\{1}", parentFolderPath, Me.txtbox_name.Text)
         ' The project file path has no extension and sits in a folder of the same name, e.g.
         ' C:\NetistProjects\Net1\Net1.
-        Me.DialogResult = Windows.Forms.DialogResult.OK
         'If the directory doesn't exist, create it.
         If Not Directory.Exists(parentFolderPath) Then
             Directory.CreateDirectory(parentFolderPath)
@@ -65,6 +64,7 @@ Public Class AddNewProject
             End If
         End If
 
+        Me.DialogResult = Windows.Forms.DialogResult.OK
         'Create a new project Object and open it's form
         Dim newProj As INetistProject
         Dim netOptions As NetistOptions

@@ -110,10 +110,6 @@ Public Class DodosDataInput
 
     Private Sub BindStations2Dgv()
         dgv_stations.AutoGenerateColumns = False
-        ' Set the data source to the master table
-        Me.dgv_stations.DataSource = bs
-        Me.dgv_stations.DataMember = db.Stations.TableName
-
         ' Set up combobox column values
         Me.dgv_stations_Name.DataPropertyName = db.Stations.ColumnName.ColumnName
         Me.dgv_stations_Type.DataPropertyName = db.Stations.ColumnKnown.ColumnName
@@ -140,12 +136,13 @@ Public Class DodosDataInput
         End If
 
         Me.dgv_stations_geoid.DataPropertyName = db.Stations.ColumnGeoidN.ColumnName
+        ' Set the data source to the master table
+        Me.dgv_stations.DataSource = bs
+        Me.dgv_stations.DataMember = db.Stations.TableName
     End Sub
 
     Private Sub BindSpiritLevelling2Dgv()
         dgv_spiritLev.AutoGenerateColumns = False
-        Me.dgv_spiritLev.DataSource = bs
-        Me.dgv_spiritLev.DataMember = db.SpiritLevelling.TableName
         GetDataBoundComboBox(dgv_spiritLev_from, db.SpiritLevelling.ColumnAt.ColumnName)
         GetDataBoundComboBox(dgv_spiritLev_to, db.SpiritLevelling.ColumnTarget.ColumnName)
 
@@ -156,12 +153,12 @@ Public Class DodosDataInput
         ElseIf project.ProjectOptions.UsedLevellingSdType = Netistoptions.LevellingWeightType.StandardDeviation Then
             dgv_spiritLev_sd.HeaderText = "Sd (m)"
         End If
+        Me.dgv_spiritLev.DataSource = bs
+        Me.dgv_spiritLev.DataMember = db.SpiritLevelling.TableName
     End Sub
 
     Private Sub BindTrigonometricLevelling2Dgv()
         dgv_trigLev.AutoGenerateColumns = False
-        Me.dgv_trigLev.DataSource = bs
-        Me.dgv_trigLev.DataMember = db.TrigLevelling.TableName
         GetDataBoundComboBox(dgv_trigLev_from, db.TrigLevelling.ColumnAt.ColumnName)
         GetDataBoundComboBox(dgv_trigLev_to, db.TrigLevelling.ColumnTarget.ColumnName)
 
@@ -171,12 +168,12 @@ Public Class DodosDataInput
         dgv_trigLev_dsSd.DataPropertyName = db.TrigLevelling.ColumnDistanceSd.ColumnName
         dgv_trigLev_zenValue.DataPropertyName = db.TrigLevelling.ColumnZenithValue.ColumnName
         dgv_trigLev_zenSd.DataPropertyName = db.TrigLevelling.ColumnZenithSd.ColumnName
+        Me.dgv_trigLev.DataSource = bs
+        Me.dgv_trigLev.DataMember = db.TrigLevelling.TableName
     End Sub
 
     Private Sub BindGpsLevelling2Dgv()
         dgv_gpsLev.AutoGenerateColumns = False
-        Me.dgv_gpsLev.DataSource = bs
-        Me.dgv_gpsLev.DataMember = db.GpsLevelling.TableName
         GetDataBoundComboBox(dgv_gpsLev_from, db.GpsLevelling.ColumnAt.ColumnName)
         GetDataBoundComboBox(dgv_gpsLev_To, db.GpsLevelling.ColumnTarget.ColumnName)
 
@@ -184,6 +181,8 @@ Public Class DodosDataInput
         dgv_gpsLev_dhSd.DataPropertyName = db.GpsLevelling.ColumnDhSd.ColumnName
         dgv_gpsLev_dN.DataPropertyName = db.GpsLevelling.ColumnDN.ColumnName
         dgv_gpsLev_dNSd.DataPropertyName = db.GpsLevelling.ColumnDNSd.ColumnName
+        Me.dgv_gpsLev.DataSource = bs
+        Me.dgv_gpsLev.DataMember = db.GpsLevelling.TableName
     End Sub
 
     Private Sub GetDataBoundComboBox(ByVal col As DataGridViewComboBoxColumn, ByVal dataPropertyName As String)

@@ -107,7 +107,7 @@ Public Class MainFormV2
         Catch ex As Xml.XmlException
             MsgBox("Corrupted File", MsgBoxStyle.Critical, "Nex File")
             Return
-        Catch ex As FileNotFoundException
+        Catch ex As IOException
             MsgBox("Invalid File", MsgBoxStyle.Critical, "Nex File")
             Return
         End Try

@@ -26,7 +26,7 @@ Public Class NetViewOptionsForm
         Me.txt_ellipseScale.Text = (0.01 / NetViewOptions.EllipseScaler).ToString("0.000#")
     End Sub
 
-    Private Sub txt_ellipseScale_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs)
+    Private Sub txt_ellipseScale_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles txt_ellipseScale.Validating
         Dim val As Double
         If Not Double.TryParse(Me.txt_ellipseScale.Text, val) OrElse Not (val > 0.0005) Then
             ' wrong format

@@ -9,6 +9,8 @@ Imports Xunit
 
 ' The importers end in a file dialog and a MessageBox; these tests drive the parts below them:
 ' ImportFromTxt and its error log, and the per-sheet readers of the Excel importers.
+' Mono's WinForms is not safe to drive from two test threads at once.
+<Collection("WinForms")>
 Public Class ImportTests
 
     Private Const Hidden As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance

@@ -1,6 +1,8 @@
 Imports NetistFull
 Imports Xunit
 
+' Mono's WinForms is not safe to drive from two test threads at once.
+<Collection("WinForms")>
 Public Class MainFormTests
 
     <Fact>

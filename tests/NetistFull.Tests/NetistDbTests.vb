@@ -3,50 +3,19 @@ Imports System.IO
 Imports NetistFull.NetistDb
 Imports Xunit
 
+' Mono's WinForms is not safe to drive from two test threads at once.
+<Collection("WinForms")>
 Public Class NetistDbTests
 
-    ' A new database made from the embedded schema as the editors make it: one command in a transaction.
-    Private Shared Function NewDatabase(resource As String) As String
-        Dim connString = $"Data Source = {Path.GetTempFileName()};foreign keys=TRUE;"
-        Using conn As New SQLiteConnection(connString)
-            conn.Open()
-            Using tr = conn.BeginTransaction, cmd As New SQLiteCommand(conn) With {.Transaction = tr}
-                Using sr As New StreamReader(GetType(NetistDataSet).Assembly.GetManifestResourceStream(resource))
-                    cmd.CommandText = sr.ReadToEnd()
-                End Using
-                cmd.ExecuteNonQuery()
-                tr.Commit()
-            End Using
-        End Using
-        Return connString
+    ' A new project of the kind; its constructor has the editor make the database from the embedded schema.
+    Private Shared Function NewGeoProject() As GeoProject
+        Dim dir = Path.Combine(Path.GetTempPath(), "i8_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(dir)
+        Return New GeoProject(Path.Combine(dir, "g"), Nothing, New NetistOptions(NetistOptions.ProjectType.Geodetic))
     End Function
 
-    ' The write order of NetistDatabaseEditor/DodosDbEditor.UpdateDatabase, until those compile here:
-    ' other deletions, stations added or changed, other changes, station deletions.
-    Private Shared Sub Save(connString As String, ds As DataSet, stations As DataTable)
-        Using conn As New SQLiteConnection(connString)
-            conn.Open()
-            Using tr = conn.BeginTransaction
-                Dim adapters = ds.Tables.Cast(Of DataTable).ToDictionary(Function(t) t, Function(t) CType(t, INetistTable).BuildDatabaseAdapter(conn, tr, True))
-                Dim others = adapters.Keys.Where(Function(t) t IsNot stations).ToList
-                others.ForEach(Sub(t) adapters(t).Update(t.Select("", "", DataViewRowState.Deleted)))
-                adapters(stations).Update(stations.Select("", "", DataViewRowState.Added Or DataViewRowState.ModifiedCurrent))
-                others.ForEach(Sub(t) adapters(t).Update(t))
-                adapters(stations).Update(stations.Select("", "", DataViewRowState.Deleted))
-                tr.Commit()
-            End Using
-        End Using
-    End Sub
-
-    ' The fill of LoadDataBase.
-    Private Shared Function Load(Of T As DataSet)(connString As String, ds As T) As T
-        Using conn As New SQLiteConnection(connString)
-            conn.Open()
-            For Each dt As DataTable In ds.Tables
-                CType(dt, INetistTable).BuildDatabaseAdapter(conn, Nothing, False).Fill(dt)
-            Next
-        End Using
-        Return ds
+    Private Shared Function Db(prj As GeoProject) As String
+        Return $"Data Source = {prj.ProjectFilePath}.nwd;"
     End Function
 
     Private Shared Function Scalar(connString As String, sql As String) As Object
@@ -72,8 +41,8 @@ Public Class NetistDbTests
 
     <Fact>
     Public Sub Geodetic_EveryObservationType_WrittenAndReadBackWithDatabaseIds()
-        Dim db = NewDatabase("NetistFull.SQLTableCreator.txt")
-        Dim ds As New NetistDataSet()
+        Dim prj = NewGeoProject()
+        Dim ds = prj.DataBaseEditor.LoadDataBase()
         Dim a = AddStation(ds, "A"), b = AddStation(ds, "B"), c = AddStation(ds, "C")
         a.Known = True
         Dim v = ds.StationVariances.GetNewStationVarianceData()
@@ -97,13 +66,13 @@ Public Class NetistDbTests
         ds.LevellingSets.Add(lev)
         Assert.True(a.StationId <= 0 AndAlso gps.AtStationId = b.StationId)
 
-        Save(db, ds, ds.Stations)
+        prj.DataBaseEditor.UpdateDatabase(ds)
 
         ' The database IDs replace the temporary ones, in the stations and in every row naming them.
         Assert.True(a.StationId > 0 AndAlso b.StationId > 0 AndAlso c.StationId > 0 AndAlso az("ID") > 0)
         Assert.Equal({b.StationId, c.StationId, c.StationId}, {gps.AtStationId, gps.TargetStationId, ha.BackSightStationId})
         Assert.Equal(a.StationId, v.VarianceId)
-        Dim back = Load(db, New NetistDataSet())
+        Dim back = prj.DataBaseEditor.LoadDataBase()
         Dim ra = CType(back.Stations.Rows.Find(a.StationId), StationRow)
         Assert.Equal({"A", "True", "4200000.5"}, {ra.Name, ra.Known.ToString, ra.Coordinate1.ToString})
         Assert.Equal(0.02, CType(back.StationVariances.Rows.Find(a.StationId), StationVarianceRow).SdEast)
@@ -119,13 +88,16 @@ Public Class NetistDbTests
         Assert.True(back.LevellingSets(0).IsSelected)
         ' One line per observation, TYPE 0 azimuth, 1-2 total station, 3 GNSS, 4 levelling.
         Assert.Equal($"{c.StationId}-{a.StationId}-0,{a.StationId}-{b.StationId}-1,{a.StationId}-{b.StationId}-2,{b.StationId}-{c.StationId}-3,{b.StationId}-{a.StationId}-4",
-                     Scalar(db, "SELECT GROUP_CONCAT(AT || '-' || TARGET || '-' || TYPE) FROM (SELECT * FROM NETVIEW_OBS ORDER BY TYPE);"))
+                     Scalar(Db(prj), "SELECT GROUP_CONCAT(AT || '-' || TARGET || '-' || TYPE) FROM (SELECT * FROM NETVIEW_OBS ORDER BY TYPE);"))
+        ' The view redrawn after the write: one line per pair of stations.
+        Assert.Equal(3, prj.NetworkView.ObservationLines.Count)
+        prj.Dispose()
     End Sub
 
     <Fact>
     Public Sub Geodetic_LoadedStationDeletedAndOneAdded_ObservationsFollow()
-        Dim db = NewDatabase("NetistFull.SQLTableCreator.txt")
-        Dim ds As New NetistDataSet()
+        Dim prj = NewGeoProject()
+        Dim ds = prj.DataBaseEditor.LoadDataBase()
         Dim a = AddStation(ds, "A"), b = AddStation(ds, "B"), c = AddStation(ds, "C")
         ds.LevellingSets.Add(Link(ds.LevellingSets.GetNewLevellingSet(), a, b))
         ds.LevellingSets.Add(Link(ds.LevellingSets.GetNewLevellingSet(), b, c))
@@ -133,26 +105,31 @@ Public Class NetistDbTests
         Dim v = ds.StationVariances.GetNewStationVarianceData()
         v.VarianceId = c.StationId
         ds.StationVariances.Add(v)
-        Save(db, ds, ds.Stations)
+        prj.DataBaseEditor.UpdateDatabase(ds)
 
         ' The DataSet's relations delete C's rows; the write order deletes them before the station.
-        Dim back = Load(db, New NetistDataSet())
+        Dim back = prj.DataBaseEditor.LoadDataBase()
         back.Stations.Rows.Find(c.StationId).Delete()
         Assert.Single(back.LevellingSets.Select("", "", DataViewRowState.CurrentRows))
         ' A station added after the load gets a temporary ID apart from the loaded ones.
         Dim d = AddStation(back, "D")
         Dim lev = Link(back.LevellingSets.GetNewLevellingSet(), d, back.Stations.Rows.Find(a.StationId))
         back.LevellingSets.Add(lev)
-        Save(db, back, back.Stations)
+        prj.DataBaseEditor.UpdateDatabase(back)
 
         Assert.True(d.StationId > c.StationId AndAlso lev.AtStationId = d.StationId)
-        Assert.Equal("0,2,0,A B D", Scalar(db, "SELECT (SELECT COUNT(*) FROM ST_VARIANCE) || ',' || (SELECT COUNT(*) FROM OBS_LEV) || ',' || " &
+        Assert.Equal("0,2,0,A B D", Scalar(Db(prj), "SELECT (SELECT COUNT(*) FROM ST_VARIANCE) || ',' || (SELECT COUNT(*) FROM OBS_LEV) || ',' || " &
                                                "(SELECT COUNT(*) FROM OBS_AZIM) || ',' || (SELECT GROUP_CONCAT(NAME, ' ') FROM STATIONS);"))
+        prj.Dispose()
     End Sub
 
     <Fact>
     Public Sub Levelling_StationsAndObservations_WrittenAndReadBack()
-        Dim db = NewDatabase("NetistFull.DodosSqlTemplate.txt")
+        Dim dir = Path.Combine(Path.GetTempPath(), "i8_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(dir)
+        ' The project's constructor makes the .ndb with its own editor; a second one works on the same file.
+        Dim prj As New DodosProject(Path.Combine(dir, "v"), Nothing, New NetistOptions(NetistOptions.ProjectType.Vertical))
+        Dim editor As New DodosDbEditor(prj)
         Dim ds As New DodosDataSet()
         Dim a = ds.Stations.GetNewStation1D(), b = ds.Stations.GetNewStation1D()
         a.Name = "A" : a.Known = True : a.Height = 100.5 : a.GeoidHeight = 40.1
@@ -169,10 +146,11 @@ Public Class NetistDbTests
         gl.DhValue = 2.7
         ds.GpsLevelling.Add(gl)
 
-        Save(db, ds, ds.Stations)
+        editor.UpdateDatabase(ds)
 
         Assert.True(a.StationId > 0 AndAlso trig.AtStationId = b.StationId)
-        Dim back = Load(db, New DodosDataSet())
+        Dim back As New DodosDataSet()
+        editor.LoadDataBase(back)
         Dim ra = CType(back.Tables("Stations").Rows.Find(a.StationId), Station1DRow)
         Dim rb = CType(back.Stations.Rows.Find(b.StationId), Station1DRow)
         Assert.True(ra.Known)
@@ -188,6 +166,7 @@ Public Class NetistDbTests
         ' The filter the levelling computations use.
         Assert.Empty(back.TrigLevelling.Select(back.TrigLevelling.ColumnSelected.ColumnName & "=1"))
         Assert.Single(back.SpiritLevelling.Select(back.SpiritLevelling.ColumnSelected.ColumnName & "=1"))
+        prj.Dispose()
     End Sub
 
 End Class

@@ -66,12 +66,13 @@ Public Class DodosDataInput
         If Not project.ProjectOptions.UsedCoordinateType = NetistOptions.CoordinateType.Projected Then
             AddHandler dgv_stations.CellFormatting, AddressOf Me.dgv_DMS_CellFormatting
         End If
+        GridEditing.Accommodate(dgv_stations, dgv_spiritLev, dgv_trigLev, dgv_gpsLev)
     End Sub
 
     Private Sub meclosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        ' Validate and EndEdit push a cell still in edit into the dataset first, so HasErrors also
-        ' sees the last edit.
-        Me.Validate()
+        ' The grid being edited and EndEdit push a cell still in edit into the dataset first, so
+        ' HasErrors also sees the last edit (Mono implements no ContainerControl.Validate).
+        If TypeOf Me.ActiveControl Is IDataGridViewEditingControl Then CType(Me.ActiveControl, IDataGridViewEditingControl).EditingControlDataGridView.EndEdit()
         bs.EndEdit()
         If db.HasErrors Then
             Dim result As DialogResult = MessageBox.Show("Errors in Data. Do you want Netist to remove them?", "Failed to exit", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
@@ -403,16 +404,19 @@ Public Class DodosDataInput
 
         For Each row As DataGridViewRow In dgv.SelectedRows
             If Not row.IsNewRow Then
-                ' Removing a row from a bound grid also deletes its DataRow, which fires
-                ' ObservationRowDeleted.
-                dgv.Rows.Remove(row)
+                ' Deleting the bound DataRow fires ObservationRowDeleted; Mono's Rows.Remove leaves
+                ' that row in place. No cell is current first: Mono's grid would commit an edit on
+                ' the row after its deletion.
+                dgv.CurrentCell = Nothing
+                CType(row.DataBoundItem, DataRowView).Delete()
             End If
         Next
     End Sub
-    Private Sub Observations_RightClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellContextMenuStripNeededEventArgs) Handles dgv_spiritLev.CellContextMenuStripNeeded, dgv_trigLev.CellContextMenuStripNeeded, dgv_gpsLev.CellContextMenuStripNeeded
-        ' Header cells are ignored. A right-click on a grid with nothing selected selects the row
-        ' under the cursor, so the menu actions have a target.
-        If e.RowIndex < 0 Or e.ColumnIndex < 0 Then
+    Private Sub Observations_RightClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellMouseEventArgs) Handles dgv_spiritLev.CellMouseClick, dgv_trigLev.CellMouseClick, dgv_gpsLev.CellMouseClick
+        ' Header cells and other buttons are ignored. A right-click on a grid with nothing selected
+        ' selects the row under the cursor, so the menu actions have a target. Its CellMouseClick
+        ' comes before the menu opens; Mono's grid never raises CellContextMenuStripNeeded.
+        If e.RowIndex < 0 Or e.ColumnIndex < 0 Or e.Button <> MouseButtons.Right Then
 
         ElseIf CType(sender, DataGridView).SelectedRows.Count = 0 Then
             CType(sender, DataGridView).Rows(e.RowIndex).Selected = True

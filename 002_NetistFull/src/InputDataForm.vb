@@ -15,8 +15,12 @@ Public Class InputDataForm
 
         Me.BindComboboxes()
         Me.bs_netistDb.DataSource = Me.db
+        ' Mono drops the station list's member, set in the designer while its parent source was still
+        ' a type.
+        Me.bs_dbStations.DataMember = Me.db.Stations.TableName
         Me.CustomizeViewInRespectToOptions()
         Me.ApplySpecialHandlers()
+        GridEditing.Accommodate(dgv_stations, dgv_stVar, dgv_ts1, dgv_ts2, dgv_gnss, dgv_azim, dgv_lev)
 
         Me.deselectedObsFont = New Font("Times New Roman", 12, FontStyle.Bold)
 
@@ -401,8 +405,10 @@ Public Class InputDataForm
         End If
     End Sub
 
-    Private Sub Observations_RightClick(sender As Object, e As DataGridViewCellContextMenuStripNeededEventArgs) Handles dgv_ts1.CellContextMenuStripNeeded, dgv_ts2.CellContextMenuStripNeeded, dgv_gnss.CellContextMenuStripNeeded, dgv_lev.CellContextMenuStripNeeded, dgv_azim.CellContextMenuStripNeeded
-        If e.RowIndex < 0 Or e.ColumnIndex < 0 Then Exit Sub
+    ' The right click's CellMouseClick comes before its menu opens; Mono's grid never raises
+    ' CellContextMenuStripNeeded.
+    Private Sub Observations_RightClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles dgv_ts1.CellMouseClick, dgv_ts2.CellMouseClick, dgv_gnss.CellMouseClick, dgv_lev.CellMouseClick, dgv_azim.CellMouseClick
+        If e.RowIndex < 0 Or e.ColumnIndex < 0 Or e.Button <> MouseButtons.Right Then Exit Sub
         With CType(sender, DataGridView)
             ' A right-click with no selection selects the clicked row so the menu acts on it. An
             ' existing selection is kept and acted on instead.
@@ -437,7 +443,10 @@ Public Class InputDataForm
         Dim dgv As DataGridView = CType(CType(sender, ToolStripMenuItem).Owner, ContextMenuStrip).SourceControl
         For Each row As DataGridViewRow In dgv.SelectedRows
             If Not row.IsNewRow Then
-                dgv.Rows.Remove(row)
+                ' Deleted through its data row, which Mono's Rows.Remove leaves in place, once no
+                ' cell is current: Mono's grid would commit an edit on the row after its deletion.
+                dgv.CurrentCell = Nothing
+                CType(row.DataBoundItem, DataRowView).Delete()
             End If
         Next
     End Sub
@@ -446,9 +455,10 @@ Public Class InputDataForm
 #Region "Validation"
     Private Sub InputDataForm_Closing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
 
-        ' Validate commits the cell being edited, and EndEdit commits the pending row edit. This
-        ' lets the RowChanged handlers run and HasErrors include the last change.
-        Me.Validate()
+        ' The grid being edited commits its cell (Mono implements no ContainerControl.Validate), and
+        ' EndEdit commits the pending row edit. This lets the RowChanged handlers run and HasErrors
+        ' include the last change.
+        If TypeOf Me.ActiveControl Is IDataGridViewEditingControl Then CType(Me.ActiveControl, IDataGridViewEditingControl).EditingControlDataGridView.EndEdit()
         Me.bs_netistDb.EndEdit()
 
 

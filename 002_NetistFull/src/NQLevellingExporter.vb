@@ -183,11 +183,12 @@ Public Class NQLevellingExporter
     Private Function CreateTrigonometricDifference(ByVal distance As Double, ByVal distanceSd As Double, ByVal zenith As Double, ByVal zenithSd As Double, ByVal ih As Double, ByVal th As Double) As Double()
         Dim tmp As Double() = New Double(1) {}
 
-        ' Zenith and its sd are in gon (400 per circle). At 100 gon cos z = 0, so the difference
-        ' is just ih − th.
+        ' Zenith and its sd are in gon (400 per circle). The earth curvature term is the one the
+        ' adjustment uses (LevellingAdjustment.2.vb), so the exported equations are those solved.
         zenith *= Math.PI / 200
         zenithSd *= Math.PI / 200
-        tmp(0) = distance * Math.Cos(zenith) + (ih - th)
+        Dim k As Double = distance * Math.Sin(zenith) / (2 * 6371000)
+        tmp(0) = distance * Math.Cos(zenith - k) / Math.Cos(k) + (ih - th)
         ' This is a variance, not a standard deviation: distanceSd² cos²z + zenithSd² sin²z d²,
         ' with zenithSd in radians. FillTrigonometricLevelling stores it in resstdtri, so the
         ' trigonometric weight in AdjustPhase1 divides by it without squaring again.
@@ -557,7 +558,7 @@ Public Class NQLevellingExporter
         For i = 0 To data.respargps - 1
             lp = lp + data.reslamda1(i) + data.reslamda2(i)
         Next
-        lp = (lp / 2) * data.respargps
+        lp = lp / (2 * data.respargps)
         If ProjectOptions.UsedGpsLevellingModel = NetistOptions.GpsLevellingModelType.ScaleOnly Then
             ' Only rows of the GPS block get model coefficients; spirit and trigonometric rows
             ' stay zero, so the model parameters touch GPS observations only.

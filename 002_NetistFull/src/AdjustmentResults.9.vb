@@ -513,8 +513,9 @@ Partial Friend Class AdjustmentResults
                             write = False
                         End If
                         ' Format "R" writes round-trip values, so the text can be read back
-                        ' without losing digits.
-                        .Write(_dataD.CxFull(i, j).ToString("R").PadRight(matrColumnWidth))
+                        ' without losing digits. CxFull is scaled by the a-posteriori variance
+                        ' factor; without UseAposteriori it is written divided by it, as the header says.
+                        .Write((_dataD.CxFull(i, j) / If(_prj.ProjectOptions.AdjustmentOptions.UseAposteriori, 1, _dataD.resskap22)).ToString("R").PadRight(matrColumnWidth))
                         cont += 1
                         ' A line breaks after three values or at the end of the matrix row.
                         ' Example: row 5 prints "5 1" with columns 1 to 3, then "5 4" with columns
@@ -564,7 +565,7 @@ Partial Friend Class AdjustmentResults
             For j As Integer = 0 To i
                 ' Values are written as text in the current culture, not as numbers and not in
                 ' round-trip form like the text export.
-                wSheet.Cells(i + 5, j + 3) = _dataD.CxFull(i, j).ToString
+                wSheet.Cells(i + 5, j + 3) = (_dataD.CxFull(i, j) / If(_prj.ProjectOptions.AdjustmentOptions.UseAposteriori, 1, _dataD.resskap22)).ToString
             Next
         Next
         wBook.SaveAs(filename)

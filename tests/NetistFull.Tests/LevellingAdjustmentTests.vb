@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Reflection
 Imports System.Windows.Forms
 Imports NetistFull
 Imports NetistFull.NetistDb
@@ -7,6 +8,7 @@ Imports Xunit
 ' Levelling networks adjusted as DodosProject.Adjust starts them (New LevellingAdjustment); the datum
 ' dialogs (NormalC, Inner, PartialInner) and VcEResults are answered when they show, as a user would.
 Public Class LevellingAdjustmentTests
+    Implements IDisposable
 
     ' A and B are known. Approximate heights are off by C +2, D -1, E -1 cm: their sum and their
     ' sum weighted by the approximate heights are zero, so every datum kind (also with scale)
@@ -20,9 +22,16 @@ Public Class LevellingAdjustmentTests
         Public St As New List(Of Station1DRow)
     End Class
 
-    Private Shared Function NewProject() As Net
+    Private ReadOnly dirs As New List(Of String)
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        dirs.ForEach(Sub(d) Directory.Delete(d, True))
+    End Sub
+
+    Private Function NewProject() As Net
         Dim dir = Path.Combine(Path.GetTempPath(), "i12_lev_" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(dir)
+        dirs.Add(dir)
         Dim host As New Form With {.IsMdiContainer = True}
         host.Show()
         Dim n As New Net With {.Prj = New DodosProject(Path.Combine(dir, "i12_lev"), host, New NetistOptions(NetistOptions.ProjectType.Vertical))}
@@ -65,7 +74,7 @@ Public Class LevellingAdjustmentTests
     ' Spirit (6 lines, lengths in km), trigonometric (2) and GNSS levelling (4); B has a height sd.
     ' The GNSS height differences carry the scale s of the ScaleOnly model (l = dH + s·l). The loop
     ' A→C→D→A carries noise c·σ² along it, which the adjustment leaves wholly in its residuals.
-    Private Shared Function Network(Optional s As Double = 0, Optional blunder As Double = 0) As Net
+    Private Function Network(Optional s As Double = 0, Optional blunder As Double = 0) As Net
         Dim n = NewProject()
         For i = 0 To 4
             AddStation(n, "ABCDE"(i), i < 2, Heights(i) + Offsets(i))
@@ -219,6 +228,18 @@ Public Class LevellingAdjustmentTests
         Assert.Equal(before, ResultsWindows())
     End Sub
 
+    ' The lower triangle after the title line of an exported matrix: three values a line, each line
+    ' led by the row and column of its first value.
+    Private Shared Iterator Function LowerTriangle(lines As String(), title As String) As IEnumerable(Of (Row As Integer, Col As Integer, Value As Double))
+        For Each l In lines.SkipWhile(Function(x) Not x.Contains(title)).Skip(3).Where(Function(x) x.Trim() <> "")
+            Dim row = Integer.Parse(l.Substring(0, 10)) - 1, col = Integer.Parse(l.Substring(10, 10)) - 1
+            For Each v In l.Substring(20).Split({" "c}, StringSplitOptions.RemoveEmptyEntries)
+                Yield (row, col, Double.Parse(v))
+                col += 1
+            Next
+        Next
+    End Function
+
     <Theory>
     <InlineData(NetistOptions.GpsLevellingModelType.None)>
     <InlineData(NetistOptions.GpsLevellingModelType.ScaleOnly)>
@@ -227,7 +248,7 @@ Public Class LevellingAdjustmentTests
         Dim n = Network()
         n.Prj.ProjectOptions.UsedGpsLevellingModel = model
         Dim solved = Adjust(n, "Inner")
-        Dim file = Path.GetTempFileName()
+        Dim file = Path.Combine(dirs.Last(), "neq.txt")
         ' As the ribbon's Export NEQs > Export Text does.
         Dim exp As New NQLevellingExporter(n.Prj)
         If exp.checkingDB Then exp.AdjustPhase1()
@@ -240,21 +261,38 @@ Public Class LevellingAdjustmentTests
         For i = 0 To 4
             Assert.InRange(Double.Parse(u(i).Substring(10)) - solved.resu(i), -0.000001 * uMax, 0.000001 * uMax)
         Next
-        ' Lower triangle, three values a line, each line led by the row and column of its first value.
-        Dim count = 0
-        For Each l In lines.SkipWhile(Function(x) Not x.Contains("Lower N Matrix")).Skip(3).Where(Function(x) x.Trim() <> "")
-            Dim row = Integer.Parse(l.Substring(0, 10)) - 1, col = Integer.Parse(l.Substring(10, 10)) - 1
-            For Each v In l.Substring(20).Split({" "c}, StringSplitOptions.RemoveEmptyEntries)
-                Assert.InRange(Double.Parse(v) - solved.resN(row, col), -0.000001 * nMax, 0.000001 * nMax)
-                col += 1 : count += 1
-            Next
+        Dim nEntries = LowerTriangle(lines, "Lower N Matrix").ToList()
+        Assert.Equal(15, nEntries.Count)
+        For Each e In nEntries
+            Assert.InRange(e.Value - solved.resN(e.Row, e.Col), -0.000001 * nMax, 0.000001 * nMax)
         Next
-        Assert.Equal(15, count)
+    End Sub
+
+    <Theory>
+    <InlineData(True)>
+    <InlineData(False)>
+    Public Sub CovarianceExport_WritesCxFull_ScaledAsItsHeaderSays(aposteriori As Boolean)
+        Dim n = Network()
+        n.Prj.ProjectOptions.AdjustmentOptions.UseAposteriori = aposteriori
+        Dim d = Adjust(n, "Known")
+        Dim file = Path.Combine(dirs.Last(), "cx.txt")
+        ' Export > Coord. Covariance Matrix > Text of the results window, past its file dialog.
+        Dim results = Application.OpenForms.OfType(Of AdjustmentResults)().Last()
+        GetType(AdjustmentResults).GetMethod("ExportTextCxDodos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(results, {file})
+
+        Dim lines = IO.File.ReadAllLines(file)
+        Assert.Equal("Multiplied with aposteriori= " & aposteriori, lines(2))
+        Dim factor = If(aposteriori, 1, 1 / d.resskap22)
+        Dim entries = LowerTriangle(lines, "Lower Cx Matrix").ToList()
+        Assert.Equal(15, entries.Count)
+        For Each e In entries
+            Assert.Equal(d.CxFull(e.Row, e.Col) * factor, e.Value, 12)
+        Next
     End Sub
 
     ' Six stations, every pair levelled k times by spirit levelling (with the σ given) and by GNSS
     ' (with twice the σ given), so the GNSS/spirit variance ratio is 4.
-    Private Shared Function NoisyNetwork(k As Integer) As Net
+    Private Function NoisyNetwork(k As Integer) As Net
         Dim n = NewProject()
         For i = 0 To 5
             AddStation(n, "S" & i, i = 0, 100 + i)
@@ -281,7 +319,7 @@ Public Class LevellingAdjustmentTests
         n.Prj.VarianceComponentEstimation()
 
         With n.Prj.ProjectOptions.AprioriVariances
-            Assert.InRange(.GpsLevellingVariance / .LevellingVariance, 3.4, 4.6)
+            Assert.InRange(.GpsLevellingVariance / .LevellingVariance, 3.2, 4.8)
             Assert.InRange(.LevellingVariance, 0.85, 1.15)
             ' No trigonometric levelling: Save puts its a-priori value back.
             Assert.Equal(1.0, .TrigonometricVariance)

@@ -16,7 +16,7 @@ Public Class XmlFilesPE
     ''' The path is relative to the application base directory. The folder must exist for
     ''' SaveCustomXmlDoc to succeed.
     ''' </summary>
-    Private Shared ReadOnly customXmlPath As String = AppDomain.CurrentDomain.BaseDirectory + "EllipsoidsAndProjections/Custom.xml"
+    Private Shared ReadOnly customXmlPath As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "EllipsoidsAndProjections/Custom.xml")
     Private buildInDoc As XDocument
     Private customDoc As XDocument
 

@@ -43,7 +43,7 @@ Public Class ApproximateStationsDataAdapter
                     End Using
                 End With
 
-                If prj.ProjectOptions.UsedCoordinateType = NetistOptions.CoordinateType.Projected Then
+                If prj.ProjectOptions.UsedCoordinateType = NetistOptions.CoordinateType.Geodetic Then
                     'If there are control points I can Get the centroid (and I'll use it as projection center)
                     sqlCMD.CommandText = "SELECT AVG(COORD1) AS LAT_CENTER,AVG(COORD2) AS LON_CENTER FROM STATIONS WHERE KNOWN = 1;"
                     Using rd As SQLiteDataReader = sqlCMD.ExecuteReader(CommandBehavior.SingleRow)
@@ -62,7 +62,7 @@ Public Class ApproximateStationsDataAdapter
 
         ' Runs after the connection is closed. Only non-new stations are converted, since new ones
         ' are still 0,0.
-        If prj.ProjectOptions.UsedCoordinateType = NetistOptions.CoordinateType.Projected Then
+        If prj.ProjectOptions.UsedCoordinateType = NetistOptions.CoordinateType.Geodetic Then
             'I need to convert the control points from ellipsoidal coordinates to projected coordinates
             For Each staz As Adjustment.Station In data.Stations.Values.Where(Function(s) s.StationState <> Adjustment.Station.State.NewStation)
                 ' Degrees to radians before projecting; for example, 45 becomes about 0.7854. The

@@ -72,7 +72,9 @@ Public Class GeoidFileReader
 
             End Using
         Catch ex As IO.FileNotFoundException
-            ' Only a missing file gives false; other IO errors propagate to the caller.
+            ' Only a missing file or folder gives false; other IO errors propagate to the caller.
+            Return False
+        Catch ex As IO.DirectoryNotFoundException
             Return False
         End Try
         Return True

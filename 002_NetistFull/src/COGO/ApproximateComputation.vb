@@ -99,7 +99,7 @@ Namespace COGO
                 data.Observations.Clear()
                 ' After this block, Coordinates hold latitude and longitude in degrees plus
                 ' ellipsoid height, not northing and easting.
-                If prj.ProjectOptions.UsedCoordinateType = NetistOptions.CoordinateType.Projected Then
+                If prj.ProjectOptions.UsedCoordinateType = NetistOptions.CoordinateType.Geodetic Then
                     For Each st As Station In data.Stations.Values
                         Dim geo As GeodeticCoord = New ProjectedCoord(st.Coordinates(0), st.Coordinates(1), st.Coordinates(2)).Convert(data.ProjectionFormula)
                         st.Coordinates(0) = geo.Latitude(GeodeticCoord.Unit.Degrees)

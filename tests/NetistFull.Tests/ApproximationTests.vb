@@ -4,10 +4,7 @@ Imports NetistFull
 Imports NetistFull.NetistDb
 Imports Xunit
 
-' Mono's WinForms runs one X connection for the process: test classes that build forms must not run
-' side by side (the test host crashes now and then when they do).
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
+<Collection("WinForms")>
 Public Class ApproximationTests
 
     ' A project path as AddNewProject makes it: a folder of its own, no extension.

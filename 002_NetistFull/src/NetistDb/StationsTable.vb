@@ -266,6 +266,8 @@ Public Class StationsTable
         ' Original version, so UPDATE and DELETE target the row as loaded even if its ID changed
         ' in memory.
         sqlParams.Add(New SQLiteParameter("@oldId", DbType.Int64, "ID", DataRowVersion.Original))
+        ' The UPDATE below spells it @oldID, and this provider matches parameter names by case.
+        sqlParams.Add(New SQLiteParameter("@oldID", DbType.Int64, "ID", DataRowVersion.Original))
 
         sb.Clear()
         sb.AppendLine("INSERT INTO STATIONS(NAME,KNOWN,COORD1,COORD2,COORD3,GEOID_N,DEFLEC_XI,DEFLEC_ETA) VALUES (@name,@known,@c1,@c2,@c3,@n,@defXi,@defEta);")
@@ -281,7 +283,7 @@ Public Class StationsTable
         adapter.DeleteCommand = sqlCmd
 
         sb.Clear()
-        sb.AppendLine("UPDATE STATIONS SET NAME=@name,KNOWN=@known,COORD1=@c1,COORD2=@c2,COORD3=@c3,GEOID_N=@n,DEFLEC_XI=@defXi,DEFLEC_ETA=@defEta WHERE ID=@oldId;")
+        sb.AppendLine("UPDATE STATIONS SET NAME=@name,KNOWN=@known,COORD1=@c1,COORD2=@c2,COORD3=@c3,GEOID_N=@n,DEFLEC_XI=@defXi,DEFLEC_ETA=@defEta WHERE ID=@oldID;")
         sqlCmd = New SQLiteCommand(sb.ToString, connection) With {.Transaction = ts}
         sqlCmd.Parameters.AddRange(sqlParams.ToArray)
         adapter.UpdateCommand = sqlCmd

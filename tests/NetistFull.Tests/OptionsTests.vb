@@ -5,6 +5,7 @@ Imports NetistFull.NetistDb
 Imports NetistFull.XmlNetistFiles
 Imports Xunit
 
+<Collection("WinForms")>
 Public Class OptionsTests
 
     ' TM87 (Greek grid) on GRS80: 38°N 23°E by Krüger's series to n^6; 38°N on the central meridian is

@@ -7,6 +7,7 @@ Imports Xunit
 
 ' Levelling networks adjusted as DodosProject.Adjust starts them (New LevellingAdjustment); the datum
 ' dialogs (NormalC, Inner, PartialInner) and VcEResults are answered when they show, as a user would.
+<Collection("WinForms")>
 Public Class LevellingAdjustmentTests
     Implements IDisposable
 
@@ -22,9 +23,18 @@ Public Class LevellingAdjustmentTests
         Public St As New List(Of Station1DRow)
     End Class
 
-    Private ReadOnly dirs As New List(Of String)
+    Private ReadOnly dirs As New List(Of String), hosts As New List(Of Form)
 
+    ' Closes the windows of the test (the project, unsaved, without asking) and removes its folders.
     Public Sub Dispose() Implements IDisposable.Dispose
+        For Each h In hosts
+            For Each prj In h.MdiChildren.OfType(Of DodosProject)()
+                prj.DatabaseData.AcceptChanges()
+                prj.HasChanges = False
+            Next
+            h.Close()
+        Next
+        Application.OpenForms.OfType(Of AdjustmentResults)().Where(Function(f) f.Text.StartsWith("i12_lev")).ToList().ForEach(Sub(f) f.Close())
         dirs.ForEach(Sub(d) Directory.Delete(d, True))
     End Sub
 
@@ -34,6 +44,7 @@ Public Class LevellingAdjustmentTests
         dirs.Add(dir)
         Dim host As New Form With {.IsMdiContainer = True}
         host.Show()
+        hosts.Add(host)
         Dim n As New Net With {.Prj = New DodosProject(Path.Combine(dir, "i12_lev"), host, New NetistOptions(NetistOptions.ProjectType.Vertical))}
         n.Prj.Show()
         Return n

@@ -132,7 +132,7 @@ Public Class AdjustmentDataAdapter
                 Dim sd1 = CDbl(dr("SD1"))
                 Dim sd2 = CDbl(dr("SD2"))
                 Dim sd3 = CDbl(dr("SD3"))
-                dict(id).FillAprioriSd(sd1, sd2, sd3)
+                dict(id).FillAprioriSd(sd2, sd1, sd3)
             End While
         End Using
     End Sub

@@ -319,7 +319,8 @@ Partial Friend Class AdjustmentResults
     End Sub
 
     Private Sub ClearListViewColumns(listView As ListView)
-        For Each col As ColumnHeader In listView.Columns
+        ' A copy is walked, as Mono's column collection refuses removal while it is enumerated.
+        For Each col As ColumnHeader In listView.Columns.Cast(Of ColumnHeader).ToList
             listView.Columns.Remove(col)
             col.Dispose()
         Next

@@ -177,11 +177,15 @@ Public Class NormalConstraintsForm
         End If
     End Sub
 
-    Private Sub BothCoordsToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HorizontallyToolStripMenuItem.Click
+    Private Sub BothCoordsToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HorizontallyToolStripMenuItem.Click, VerticallyToolStripMenuItem.Click, AllToolStripMenuItem.Click
         If Me.lst_constraints.SelectedItems.Count = 0 Then Exit Sub
         Dim sel = Me.lst_constraints.SelectedItems(0)
-        sel.SubItems(1).Text = "Fixed X"
-        sel.SubItems(2).Text = "Fixed Y"
+        ' The coordinate cells 2 and 3 are horizontal, cell 4 the height.
+        If sender IsNot VerticallyToolStripMenuItem Then
+            sel.SubItems(2).Text = "Fix"
+            sel.SubItems(3).Text = "Fix"
+        End If
+        If sender IsNot HorizontallyToolStripMenuItem Then sel.SubItems(4).Text = "Fix"
     End Sub
 
 
@@ -203,26 +207,31 @@ Public Class NormalConstraintsForm
         End If
     End Sub
 
-    Private Sub BothCoordsToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BothCoordsToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HorizontallyToolStripMenuItem1.Click, VerticallyToolStripMenuItem1.Click, AllToolStripMenuItem1.Click
         If Me.lst_constraints.SelectedItems.Count = 0 Then Exit Sub
         Dim sel = Me.lst_constraints.SelectedItems(0)
-        sel.SubItems(1).Text = "Constrained X"
-        sel.SubItems(2).Text = "Constrained Y"
+        If sender IsNot VerticallyToolStripMenuItem1 Then
+            sel.SubItems(2).Text = "Weighted"
+            sel.SubItems(3).Text = "Weighted"
+        End If
+        If sender IsNot HorizontallyToolStripMenuItem1 Then sel.SubItems(4).Text = "Weighted"
     End Sub
 
     Private Sub ClearToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ClearToolStripMenuItem.Click
         If Me.lst_constraints.SelectedItems.Count = 0 Then Exit Sub
         Dim sel = Me.lst_constraints.SelectedItems(0)
-        sel.SubItems(1).Text = ""
         sel.SubItems(2).Text = ""
+        sel.SubItems(3).Text = ""
+        sel.SubItems(4).Text = ""
     End Sub
 
     Private Sub ClearAllToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ClearAllToolStripMenuItem.Click
         Me.lst_constraints.BeginUpdate()
 
         For Each item As ListViewItem In Me.lst_constraints.Items
-            item.SubItems(1).Text = ""
             item.SubItems(2).Text = ""
+            item.SubItems(3).Text = ""
+            item.SubItems(4).Text = ""
         Next
 
         Me.lst_constraints.EndUpdate()

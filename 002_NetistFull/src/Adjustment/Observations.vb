@@ -77,16 +77,16 @@ Namespace Adjustment
             Dim cos(1) As Vector
             Select Case dimension
                 Case Adjustment.Dimension.Projected2D
-                    cos(0) = New Vector(New Double() {coeff(0), coeff(1)})
-                    cos(1) = New Vector(New Double() {coeff(2), coeff(3)})
+                    cos(0) = New Vector(New Double() {coeff(0), coeff(1)}, Vector.Type.Row)
+                    cos(1) = New Vector(New Double() {coeff(2), coeff(3)}, Vector.Type.Row)
                     Return cos
                 Case Adjustment.Dimension.Geodetic2D
-                    cos(0) = New Vector(New Double() {coeff(0), coeff(1)})
-                    cos(1) = New Vector(New Double() {coeff(3), coeff(4)})
+                    cos(0) = New Vector(New Double() {coeff(0), coeff(1)}, Vector.Type.Row)
+                    cos(1) = New Vector(New Double() {coeff(3), coeff(4)}, Vector.Type.Row)
                     Return cos
                 Case Adjustment.Dimension.Geodetic3D
-                    cos(0) = New Vector(New Double() {coeff(0), coeff(1), coeff(2)})
-                    cos(1) = New Vector(New Double() {coeff(3), coeff(4), coeff(5)})
+                    cos(0) = New Vector(New Double() {coeff(0), coeff(1), coeff(2)}, Vector.Type.Row)
+                    cos(1) = New Vector(New Double() {coeff(3), coeff(4), coeff(5)}, Vector.Type.Row)
                     Return cos
                 Case Else
                     Return Nothing
@@ -520,7 +520,7 @@ Namespace Adjustment
             Dim aj As Vector = ais(1)
             Me.HelperAtAndTargetToNormalEquations(_resValue, ai, aj, NQ, data, dimension)
             'Direction part: Although same observation variance, coefficients vary
-            Dim ds As New Vector(0)
+            Dim ds As New Vector(0, Vector.Type.Row)
             ' The orientation unknown enters each reading with coefficient −1. Its normal entries
             ' are therefore w on the diagonal, −w·a against the coordinates and −w·b on the
             ' right-hand side.

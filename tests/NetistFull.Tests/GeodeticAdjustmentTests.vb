@@ -7,6 +7,7 @@ Imports NetistFull.Adjustment
 Imports NetistFull.NetistDb
 Imports Xunit
 
+<Collection("WinForms")>
 Public Class GeodeticAdjustmentTests
 
     ' Four stations, north/east/up in metres from the first; A and B are control stations.
@@ -24,12 +25,13 @@ Public Class GeodeticAdjustmentTests
     End Function
 
     ' Writes the network through the project's database editor: the stations, then in each of `sets`
-    ' rounds a direction set at every station and the distances (3D: and zenith angles), computed
-    ' from true places with noise of noise (directions: dirNoise) standard deviations; the new
-    ' stations C and D truly lie some centimetres off their written places. Returns the true
-    ' coordinates the adjustment works in, by station id.
+    ' rounds a direction set at every station and the distances (3D: and zenith angles), and GNSS
+    ' baselines scaled by gps (0: none), computed from true places with noise of noise (directions:
+    ' dirNoise) standard deviations; the new stations C and D truly lie some centimetres off their
+    ' written places; with others, also an azimuth A-B, an angle at C from A to B and (3D) a height
+    ' difference A-D. Returns the true coordinates the adjustment works in, by station id.
     Private Shared Function WriteNetwork(prj As GeoProject, Optional noise As Double = 0, Optional dirNoise As Double = 0, Optional sets As Integer = 1,
-                                         Optional gps As Boolean = False, Optional blunder As Double = 0) As Dictionary(Of Integer, Double())
+                                         Optional gps As Double = 0, Optional blunder As Double = 0, Optional others As Boolean = False) As Dictionary(Of Integer, Double())
         Dim nde = prj.DataBaseEditor, dimension = DimensionOf(prj)
         Dim ds = nde.LoadDataBase()
         Dim rows As New List(Of StationRow)
@@ -52,33 +54,44 @@ Public Class GeodeticAdjustmentTests
         If dimension <> Dimension.Projected2D Then t(3)(2) += 0.05
         Dim rnd As New Random(11)
         Dim gauss = Function(sd As Double) sd * Math.Sqrt(-2 * Math.Log(1 - rnd.NextDouble)) * Math.Cos(2 * Math.PI * rnd.NextDouble)
-        Dim ell = truth.Ellipsoid
+        Dim ell = truth.Ellipsoid, plane = dimension = Dimension.Projected2D
+        Dim az = Function(i As Integer, j As Integer) If(plane, GeodeticFunctions.AzimuthEquationPlanar(t(i), t(j)), GeodeticFunctions.AzimuthEquationInLocalGeodetic(t(i), t(j), ell)) * 200 / Math.PI
         For k = 1 To sets
             For i = 0 To 3
                 For j = 0 To 3
                     If i = j Then Continue For
                     Dim dr = ds.TSDirectionSets.GetNewTSDirectionSet()
                     dr.AtStationId = rows(i).StationId : dr.TargetStationId = rows(j).StationId : dr.DirectionSetNumber = k
-                    Dim az = If(dimension = Dimension.Projected2D, GeodeticFunctions.AzimuthEquationPlanar(t(i), t(j)), GeodeticFunctions.AzimuthEquationInLocalGeodetic(t(i), t(j), ell))
-                    dr.DirectionValue = (az * 200 / Math.PI - 37 * i - 11 * k + 400) Mod 400 + dirNoise * gauss(0.0005) : dr.DirectionSd = 0.0005
+                    dr.DirectionValue = (az(i, j) - 37 * i - 11 * k + 400) Mod 400 + dirNoise * gauss(0.0005) : dr.DirectionSd = 0.0005
                     If i < j Then
-                        Dim dist = If(dimension = Dimension.Projected2D, GeodeticFunctions.DistanceEquationPlanar(t(i), t(j)), GeodeticFunctions.DistanceEquationInLocalGeodetic(t(i), t(j), ell))
+                        Dim dist = If(plane, GeodeticFunctions.DistanceEquationPlanar(t(i), t(j)), GeodeticFunctions.DistanceEquationInLocalGeodetic(t(i), t(j), ell))
                         dr.DistanceValue = dist + noise * gauss(0.005) + If(i = 0 AndAlso j = 2 AndAlso k = 1, blunder, 0) : dr.DistanceSd = 0.005
-                        If dimension <> Dimension.Projected2D Then
-                            dr.ZenithValue = 100 - GeodeticFunctions.VerticalAngleEquationInLocalGeodetic(t(i), t(j), ell) * 200 / Math.PI + noise * gauss(0.001) : dr.ZenithSd = 0.001
+                        If Not plane Then
+                            dr.ZenithValue = (500 - GeodeticFunctions.VerticalAngleEquationInLocalGeodetic(t(i), t(j), ell) * 200 / Math.PI) Mod 400 + noise * gauss(0.001) : dr.ZenithSd = 0.001
                         End If
                     End If
                     ds.TSDirectionSets.Add(dr)
-                    If gps AndAlso i < j AndAlso k = 1 Then
+                    If gps <> 0 AndAlso i < j AndAlso k = 1 Then
                         Dim g = ds.GpsBaselineSets.GetNewGpsBaselineSet()
                         g.AtStationId = rows(i).StationId : g.TargetStationId = rows(j).StationId
                         Dim xi = GeodeticFunctions.GeodeticToGeocentric(t(i)(0), t(i)(1), t(i)(2), ell), xj = GeodeticFunctions.GeodeticToGeocentric(t(j)(0), t(j)(1), t(j)(2), ell)
-                        g.Vector.DeltaX = xj(0) - xi(0) + noise * gauss(0.01) : g.Vector.DeltaY = xj(1) - xi(1) + noise * gauss(0.01) : g.Vector.DeltaZ = xj(2) - xi(2) + noise * gauss(0.01)
+                        g.Vector.DeltaX = gps * (xj(0) - xi(0)) + noise * gauss(0.01) : g.Vector.DeltaY = gps * (xj(1) - xi(1)) + noise * gauss(0.01) : g.Vector.DeltaZ = gps * (xj(2) - xi(2)) + noise * gauss(0.01)
                         ds.GpsBaselineSets.Add(g)
                     End If
                 Next
             Next
         Next
+        If others Then
+            Dim a = ds.AzimuthSets.GetNewAzimuthSet(), h = ds.TSHorizontalAngleSets.GetNewTSHorizontalAngleSet(), l = ds.LevellingSets.GetNewLevellingSet()
+            a.AtStationId = rows(0).StationId : a.TargetStationId = rows(1).StationId : a.AzimuthValue = az(0, 1)
+            h.AtStationId = rows(2).StationId : h.BackSightStationId = rows(0).StationId : h.TargetStationId = rows(1).StationId
+            h.HorizontalAngleValue = (az(2, 1) - az(2, 0) + 400) Mod 400 : h.HorizontalAngleSd = 0.0005
+            ds.AzimuthSets.Add(a) : ds.TSHorizontalAngleSets.Add(h)
+            If Not plane Then
+                l.AtStationId = rows(0).StationId : l.TargetStationId = rows(3).StationId : l.LevellingValue = t(3)(2) - t(0)(2)
+                ds.LevellingSets.Add(l)
+            End If
+        End If
         nde.UpdateDatabase(ds)
         Return rows.ToDictionary(Function(r) r.StationId, Function(r) truth.Stations(r.StationId).Coordinates)
     End Function
@@ -158,7 +171,7 @@ Public Class GeodeticAdjustmentTests
     <Fact>
     Public Sub Adjust_FromTheProject_ShowsStationsObservationsAndEllipses_AndCopiesRows()
         Dim prj = NewProject(NetistOptions.ProjectType.Geodetic)
-        WriteNetwork(prj, noise:=1, dirNoise:=1, gps:=True)
+        WriteNetwork(prj, noise:=1, dirNoise:=1, gps:=1)
         AnswerDatum(INetistProject.AdjustmentType.Normal)
         prj.Adjust(INetistProject.AdjustmentType.Normal)
         Dim res = Application.OpenForms.OfType(Of AdjustmentResults).Single
@@ -199,7 +212,7 @@ Public Class GeodeticAdjustmentTests
     <InlineData(NetistOptions.ProjectType.Local3d, INetistProject.AdjustmentType.SemiInner)>
     Public Sub ConsistentNetwork_EachDatum_ReturnsTheTrueNetworkInOneIteration(type As NetistOptions.ProjectType, kind As INetistProject.AdjustmentType)
         Dim prj = NewProject(type)
-        Dim truth = WriteNetwork(prj, gps:=type = NetistOptions.ProjectType.Geodetic)
+        Dim truth = WriteNetwork(prj, gps:=If(type = NetistOptions.ProjectType.Geodetic, 1, 0), others:=kind = INetistProject.AdjustmentType.Normal)
         Dim approx = New AdjustmentProcess(prj, DimensionOf(prj)).ProcessData.Stations
         Dim proc = Adjust(prj, kind)
         Assert.False(proc.IsAborted)
@@ -225,6 +238,43 @@ Public Class GeodeticAdjustmentTests
                 Next
             Next
         End If
+    End Sub
+
+    <Fact>
+    Public Sub GnssParameters_WhenSolved_TakeUpTheScaleOfTheBaselines()
+        Dim prj = NewProject(NetistOptions.ProjectType.Geodetic)
+        Dim truth = WriteNetwork(prj, gps:=1.00001)
+        prj.ProjectOptions.AdjustmentOptions.SolveGpsParameters = True
+        Dim proc = Adjust(prj, INetistProject.AdjustmentType.Normal)
+        Dim pars = proc.ProcessData.NuissanceGPSParameters
+        Assert.Equal("10.000 0.000 0.000 0.000", $"{pars.LocalScale:0.000} {pars.LocalRotation(0):0.000} {pars.LocalRotation(1):0.000} {pars.LocalRotation(2):0.000}")
+        For Each k In truth.Keys
+            Assert.All(Offset(proc.ProcessData.Stations(k).Coordinates, truth(k), proc.Dimension), Sub(d) Assert.InRange(d, -0.0001, 0.0001))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub ConstraintsMenu_MarksTheCoordinateCellsItsItemsName()
+        Dim prj = NewProject(NetistOptions.ProjectType.Geodetic)
+        WriteNetwork(prj)
+        Using f As New NormalConstraintsForm(New AdjustmentProcess(prj, Dimension.Geodetic3D), prj)
+            f.Show()
+            Dim cells = Function(i As Integer) String.Join("|", f.lst_constraints.Items(i).SubItems.Cast(Of ListViewItem.ListViewSubItem).Skip(1).Select(Function(c) c.Text))
+            f.lst_constraints.Items(0).Selected = True
+            f.HorizontallyToolStripMenuItem.PerformClick()
+            Assert.Equal("No|Fix|Fix|", cells(0))
+            f.VerticallyToolStripMenuItem1.PerformClick()
+            Assert.Equal("No|Fix|Fix|Weighted", cells(0))
+            f.ClearToolStripMenuItem.PerformClick()
+            Assert.Equal("No|||", cells(0))
+            f.AllToolStripMenuItem.PerformClick()
+            f.lst_constraints.Items(0).Selected = False
+            f.lst_constraints.Items(1).Selected = True
+            f.HorizontallyToolStripMenuItem1.PerformClick()
+            Assert.Equal("No|Fix|Fix|Fix No|Weighted|Weighted|", cells(0) & " " & cells(1))
+            f.ClearAllToolStripMenuItem.PerformClick()
+            Assert.Equal("No||| No|||", cells(0) & " " & cells(1))
+        End Using
     End Sub
 
     <Fact>
@@ -271,11 +321,15 @@ Public Class GeodeticAdjustmentTests
         Dim prj = NewProject(NetistOptions.ProjectType.Horizontal)
         Dim truth = WriteNetwork(prj)
         prj.ProjectOptions.AdjustmentOptions.UseAposteriori = False
-        Dim neq = Path.GetTempFileName(), cov = Path.GetTempFileName(), covXls = Path.GetTempFileName() & ".xlsx"
+        Dim neq = Path.GetTempFileName(), neqXls = neq & ".xlsx", cov = Path.GetTempFileName(), covXls = cov & ".xlsx"
         ' Export NEQs (ribbon): the corrections (cm) from the written to the true places solve them.
         Call New NormalEquationsExporter(prj).WriteNQsToText(neq)
+        Call New NormalEquationsExporter(prj).WriteNQsToExcel(neqXls)
         Dim u(7) As Double
         Dim n = ReadExport(neq, 8, u)
+        Dim book = CreateObject("Excel.Application").Workbooks.Open(neqXls)
+        Assert.Equal(u(7), CDbl(book.Worksheets(1).Cells(11, 3).Value), 9)
+        Assert.Equal(n(7, 6), CDbl(book.Worksheets(2).Cells(11, 9).Value), 9)
         Dim approx = New AdjustmentProcess(prj, Dimension.Projected2D).ProcessData.Stations
         Dim delta = truth.Keys.SelectMany(Function(k) Offset(truth(k), approx(k).Coordinates, Dimension.Projected2D)).Select(Function(x) x * 100).ToArray
         For r = 0 To 7

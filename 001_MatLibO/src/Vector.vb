@@ -34,7 +34,7 @@ Public Class Vector
     ''' !!! THE VECTOR IS COPY BY REFERENCE !!!
     ''' </summary>
     ''' <param name="data">Array to be converted to the vector</param>
-    Public Sub New(ByVal data As Double(), Optional ByVal type As Type = Type.Column)
+    Public Sub New(ByVal data As Double(), Optional ByVal type As Type = Type.Row)
         ' The array is kept, not copied, so later writes through either the array or this vector
         ' show up in both.
         _data = data

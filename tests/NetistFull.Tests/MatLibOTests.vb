@@ -22,7 +22,7 @@ Public Class MatLibOTests
         ' The matrix decomposed is left as it was.
         Assert.Equal(37.0, a(1, 1))
         ' A x = b with x = (1, 2, 3).
-        Dim x As Vector = a.CholeskyDecomposition().Solve(New Vector(New Double() {-20, -43, 192}))
+        Dim x As Vector = a.CholeskyDecomposition().Solve(New Vector(New Double() {-20, -43, 192}, Vector.Type.Column))
         Assert.Equal(1.0, x(0), 9)
         Assert.Equal(2.0, x(1), 9)
         Assert.Equal(3.0, x(2), 9)
@@ -77,7 +77,7 @@ Public Class MatLibOTests
         Dim atb As Matrix = b.DotThisTransposeMult(b)
         Assert.Equal(3, atb.RowCount)
         Assert.Equal(36.0, atb(1, 2))
-        Dim v As Vector = b * New Vector(New Double() {1, 1, 1})
+        Dim v As Vector = b * New Vector(New Double() {1, 1, 1}, Vector.Type.Column)
         Assert.Equal(Vector.Type.Column, v.VectorType)
         Assert.Equal(15.0, v(1))
         Assert.Throws(Of Exception)(Function() c * c)

@@ -77,16 +77,16 @@ Namespace Adjustment
             Dim cos(1) As Vector
             Select Case dimension
                 Case Adjustment.Dimension.Projected2D
-                    cos(0) = New Vector(New Double() {coeff(0), coeff(1)}, Vector.Type.Row)
-                    cos(1) = New Vector(New Double() {coeff(2), coeff(3)}, Vector.Type.Row)
+                    cos(0) = New Vector(New Double() {coeff(0), coeff(1)})
+                    cos(1) = New Vector(New Double() {coeff(2), coeff(3)})
                     Return cos
                 Case Adjustment.Dimension.Geodetic2D
-                    cos(0) = New Vector(New Double() {coeff(0), coeff(1)}, Vector.Type.Row)
-                    cos(1) = New Vector(New Double() {coeff(3), coeff(4)}, Vector.Type.Row)
+                    cos(0) = New Vector(New Double() {coeff(0), coeff(1)})
+                    cos(1) = New Vector(New Double() {coeff(3), coeff(4)})
                     Return cos
                 Case Adjustment.Dimension.Geodetic3D
-                    cos(0) = New Vector(New Double() {coeff(0), coeff(1), coeff(2)}, Vector.Type.Row)
-                    cos(1) = New Vector(New Double() {coeff(3), coeff(4), coeff(5)}, Vector.Type.Row)
+                    cos(0) = New Vector(New Double() {coeff(0), coeff(1), coeff(2)})
+                    cos(1) = New Vector(New Double() {coeff(3), coeff(4), coeff(5)})
                     Return cos
                 Case Else
                     Return Nothing

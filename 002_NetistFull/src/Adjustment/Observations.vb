@@ -520,7 +520,7 @@ Namespace Adjustment
             Dim aj As Vector = ais(1)
             Me.HelperAtAndTargetToNormalEquations(_resValue, ai, aj, NQ, data, dimension)
             'Direction part: Although same observation variance, coefficients vary
-            Dim ds As New Vector(0)
+            Dim ds As New Vector(0, Vector.Type.Row)
             ' The orientation unknown enters each reading with coefficient −1. Its normal entries
             ' are therefore w on the diagonal, −w·a against the coordinates and −w·b on the
             ' right-hand side.

@@ -266,6 +266,8 @@ Public Class StationsTable
         ' Original version, so UPDATE and DELETE target the row as loaded even if its ID changed
         ' in memory.
         sqlParams.Add(New SQLiteParameter("@oldId", DbType.Int64, "ID", DataRowVersion.Original))
+        ' The UPDATE below spells it @oldID, and this provider matches parameter names by case.
+        sqlParams.Add(New SQLiteParameter("@oldID", DbType.Int64, "ID", DataRowVersion.Original))
 
         sb.Clear()
         sb.AppendLine("INSERT INTO STATIONS(NAME,KNOWN,COORD1,COORD2,COORD3,GEOID_N,DEFLEC_XI,DEFLEC_ETA) VALUES (@name,@known,@c1,@c2,@c3,@n,@defXi,@defEta);")

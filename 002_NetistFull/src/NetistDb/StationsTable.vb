@@ -283,7 +283,7 @@ Public Class StationsTable
         adapter.DeleteCommand = sqlCmd
 
         sb.Clear()
-        sb.AppendLine("UPDATE STATIONS SET NAME=@name,KNOWN=@known,COORD1=@c1,COORD2=@c2,COORD3=@c3,GEOID_N=@n,DEFLEC_XI=@defXi,DEFLEC_ETA=@defEta WHERE ID=@oldId;")
+        sb.AppendLine("UPDATE STATIONS SET NAME=@name,KNOWN=@known,COORD1=@c1,COORD2=@c2,COORD3=@c3,GEOID_N=@n,DEFLEC_XI=@defXi,DEFLEC_ETA=@defEta WHERE ID=@oldID;")
         sqlCmd = New SQLiteCommand(sb.ToString, connection) With {.Transaction = ts}
         sqlCmd.Parameters.AddRange(sqlParams.ToArray)
         adapter.UpdateCommand = sqlCmd

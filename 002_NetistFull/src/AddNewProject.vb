@@ -33,10 +33,10 @@ Public Class AddNewProject
         End If
 
         'Project path will be path-to-single-folder
-        Dim parentFolderPath As String = String.Format("{0}\{1}", Me.txtbox_directory.Text, Me.txtbox_name.Text)
+        Dim parentFolderPath As String = Path.Combine(Me.txtbox_directory.Text, Me.txtbox_name.Text)
 
         'The Location of the Active Project File will be in the "project folder"; The Project Name should match the Folder Name.
-        filePath = String.Format("{0}\{1}", parentFolderPath, Me.txtbox_name.Text)
+        filePath = Path.Combine(parentFolderPath, Me.txtbox_name.Text)
         ' The project file path has no extension and sits in a folder of the same name, e.g.
         ' C:\NetistProjects\Net1\Net1.
         'If the directory doesn't exist, create it.

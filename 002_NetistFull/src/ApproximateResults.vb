@@ -588,15 +588,19 @@ Public Class ApproximateResults
     ''' <param name="sender">The source of the event.</param>
     ''' <param name="e">The <see cref="EventArgs"/> instance containing the event data.</param>
     Private Sub g_OK(sender As Object, e As EventArgs)
-        ' All three coordinates are written for every new station in every project type, so
-        ' Coordinates must hold at least three values even in 2D projects.
+        ' As in the report, a new station's horizontal coordinates are written only when they were
+        ' computed, and its height only when it was; everything else keeps its stored value.
         For Each s In (From st In apxProc.ProcessData.Stations Where st.Value.StationState = Adjustment.Station.State.NewStation)
             ' A station key missing from the table gives Nothing here, and the assignment below
             ' throws before anything is saved.
             Dim station = CType(g_apprioriStations.Rows.Find(s.Key), StationRow)
-            station.Coordinate1 = s.Value.Coordinates(0)
-            station.Coordinate2 = s.Value.Coordinates(1)
-            station.Coordinate3 = s.Value.Coordinates(2)
+            If apxProc.IsStationComputed(s.Key, COGO.ApproximateComputation.Position.Horizontal) Then
+                station.Coordinate1 = s.Value.Coordinates(0)
+                station.Coordinate2 = s.Value.Coordinates(1)
+            End If
+            If apxProc.IsStationComputed(s.Key, COGO.ApproximateComputation.Position.Vertical) Then
+                station.Coordinate3 = s.Value.Coordinates(2)
+            End If
         Next
         ' The table is written back before HasChanges is set and the form closes. An exception
         ' from the update leaves the form open and the project unmarked.

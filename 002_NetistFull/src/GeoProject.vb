@@ -98,10 +98,12 @@ Public Class GeoProject
 
         End If
 
-        ' Reached on Yes, on No, or when nothing changed. With No, unsaved edits are dropped along
-        ' with the working file.
-        _nde.CleanTemporaryWorkingFile()
+    End Sub
 
+    ' Runs once the window has really closed (a later Cancel of Exit keeps it open). With No,
+    ' unsaved edits are dropped along with the working file.
+    Private Sub GeoProject_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+        _nde.CleanTemporaryWorkingFile()
     End Sub
 
 
@@ -137,9 +139,8 @@ Public Class GeoProject
             DataBaseEditor.UpdateDatabase(dsTest)
         End If
 
-        ' HasChanges is assigned from the scratch dataset, so it reflects this import, even one
-        ' that was rejected for errors.
-        HasChanges = dsTest.HasChanges()
+        ' UpdateDatabase marks the project changed when it writes rows; an import rejected for
+        ' errors leaves HasChanges as it was.
         dsTest.Clear()
         dsTest.Dispose()
     End Sub

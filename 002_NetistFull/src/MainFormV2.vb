@@ -6,8 +6,9 @@ Public Class MainFormV2
     ' On Form Loaded
     Private Sub MainFormV2_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         'Set default project path
+        ' Mono saves an untouched default as empty, so an empty setting takes the setting's own default.
         If My.Settings.DefaultFilePath = "" Then
-            My.Settings.DefaultFilePath = "C:\NetistProjects"
+            My.Settings.DefaultFilePath = CStr(My.Settings.Properties("DefaultFilePath").DefaultValue)
         End If
         'Set Culture to US
         Application.CurrentCulture = New CultureInfo("EN-US")
@@ -165,7 +166,7 @@ Public Class MainFormV2
             If OpenFD.ShowDialog = Windows.Forms.DialogResult.Cancel Then Return
             ' The extension is stripped, e.g. C:\NetistProjects\Net1.nex becomes
             ' C:\NetistProjects\Net1, to match how ProjectFilePath and recent entries are stored.
-            filename = Path.GetDirectoryName(OpenFD.FileName) + "\" + Path.GetFileNameWithoutExtension(OpenFD.FileName)
+            filename = Path.Combine(Path.GetDirectoryName(OpenFD.FileName), Path.GetFileNameWithoutExtension(OpenFD.FileName))
         End Using
 
         ' This is an exact, case-sensitive string comparison. Every MDI child must implement
@@ -192,7 +193,7 @@ Public Class MainFormV2
             result = FileSaveD.ShowDialog()
             If FileSaveD.FileName <> "" Then
                 ' As with Load, the stored path drops the .nex extension.
-                filename = Path.GetDirectoryName(FileSaveD.FileName) + "\" + Path.GetFileNameWithoutExtension(FileSaveD.FileName)
+                filename = Path.Combine(Path.GetDirectoryName(FileSaveD.FileName), Path.GetFileNameWithoutExtension(FileSaveD.FileName))
             End If
         End Using
         ' Cancel is checked only after the dialog is disposed; on Cancel the project path stays

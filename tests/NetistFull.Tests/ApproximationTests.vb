@@ -93,14 +93,19 @@ Public Class ApproximationTests
     <Fact>
     Public Sub Approximate_GeodeticBaselines_SaveWritesTheNewStations()
         ' B = A + (B - A); C at the start of the baseline C -> A. GRS80 vectors of the true points.
+        ' E is reached by a levelling line only: its height is computed, its stored position is not.
         Dim prj = GeoProjectWith(NetistOptions.ProjectType.Geodetic,
-            {New Object() {"A", True, 38.0, 23.7, 150.0}, New Object() {"B", False, 0.0, 0.0, 0.0}, New Object() {"C", False, 0.0, 0.0, 0.0}},
+            {New Object() {"A", True, 38.0, 23.7, 150.0}, New Object() {"B", False, 0.0, 0.0, 0.0}, New Object() {"C", False, 0.0, 0.0, 0.0},
+             New Object() {"E", False, 38.02, 23.705, 0.0}},
             Sub(ds, st)
                 For Each v In {(st("A"), st("B"), -1310.457, 1342.989, 893.0999), (st("C"), st("A"), -250.859, -1069.4906, 893.2094)}
                     Dim g = Link(ds.GpsBaselineSets.GetNewGpsBaselineSet(), v.Item1, v.Item2)
                     g.Vector.DeltaX = v.Item3 : g.Vector.DeltaY = v.Item4 : g.Vector.DeltaZ = v.Item5
                     ds.GpsBaselineSets.Add(g)
                 Next
+                Dim lev = Link(ds.LevellingSets.GetNewLevellingSet(), st("A"), st("E"))
+                lev.LevellingValue = 12.5
+                ds.LevellingSets.Add(lev)
             End Sub)
         OnDialog(Of ApproximateResults)(Sub(f) f.btn_ok.PerformClick())
 
@@ -110,7 +115,7 @@ Public Class ApproximationTests
         prj.DataBaseEditor.LoadDataBaseTable(t)
         Dim rows = t.Rows.Cast(Of StationRow).ToDictionary(Function(r) r.Name)
         ' 0.0000003° is about 3 cm.
-        For Each p In {("B", 38.01, 23.72, 180.0), ("C", 37.99, 23.71, 120.0)}
+        For Each p In {("B", 38.01, 23.72, 180.0), ("C", 37.99, 23.71, 120.0), ("E", 38.02, 23.705, 162.5)}
             Dim r = rows(p.Item1)
             Assert.True(Math.Abs(r.Coordinate1 - p.Item2) < 0.0000003 AndAlso Math.Abs(r.Coordinate2 - p.Item3) < 0.0000003 AndAlso
                         Math.Abs(r.Coordinate3 - p.Item4) < 0.03, $"{r.Name}: {r.Coordinate1} {r.Coordinate2} {r.Coordinate3}")

@@ -241,6 +241,17 @@ Public Class GeodeticAdjustmentTests
     End Sub
 
     <Fact>
+    Public Sub HorizontalAngle_Statistics_KeepTheResidualOfTheSolvedPass()
+        ' One pass: C and D move by their whole corrections (centimetres), and the angle at C of the
+        ' consistent network must still be met, as the residual of that pass says.
+        Dim prj = NewProject(NetistOptions.ProjectType.Horizontal)
+        WriteNetwork(prj, others:=True)
+        prj.ProjectOptions.AdjustmentOptions.MaxIterations = 0
+        Dim proc = Adjust(prj, INetistProject.AdjustmentType.Normal)
+        Assert.InRange(proc.ProcessData.Observations.OfType(Of HorizontalAngle).Single.ResidualValue, -0.00001, 0.00001)
+    End Sub
+
+    <Fact>
     Public Sub GnssParameters_WhenSolved_TakeUpTheScaleOfTheBaselines()
         Dim prj = NewProject(NetistOptions.ProjectType.Geodetic)
         Dim truth = WriteNetwork(prj, gps:=1.00001)

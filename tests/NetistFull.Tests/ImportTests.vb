@@ -7,8 +7,9 @@ Imports NetistFull.NetistDb
 Imports NetistFull.NetistTextFiles
 Imports Xunit
 
-' The importers end in a file dialog and a MessageBox; these tests drive the parts below them:
-' ImportFromTxt and its error log, and the per-sheet readers of the Excel importers.
+' The importers end in a file dialog and a MessageBox; the geodetic text import answers them, the
+' other tests drive the parts below them: ImportFromTxt and its error log, and the per-sheet
+' readers of the Excel importers.
 ' Mono's WinForms is not safe to drive from two test threads at once.
 <Collection("WinForms")>
 Public Class ImportTests
@@ -127,17 +128,17 @@ Public Class ImportTests
     End Function
 
     <Fact>
-    Public Sub TextImport_GeodeticProject_EveryRecordReachesTheDatabase()
-        ' GeoProject.ImportFile: a scratch dataset with the project's stations, the import, then
-        ' the database unless the dataset has errors.
-        Using prj As New GeoProject(NewProjectPath("i9_geo"), Nothing, New NetistOptions(NetistOptions.ProjectType.Geodetic))
-            Dim dsTest As New NetistDataSet(prj.ProjectOptions)
-            prj.DataBaseEditor.LoadDataBaseTable(dsTest.Stations)
-            Assert.Equal("", ImportText(dsTest, GeoText))
-            Assert.False(dsTest.HasErrors)
-            prj.DataBaseEditor.UpdateDatabase(dsTest)
-
-            Dim back = prj.DataBaseEditor.LoadDataBase()
+    Public Sub TextImport_GeodeticProject_EveryRecordReachesTheDatabase_AndCloseAsksToSaveIt()
+        ' GeoProject.ImportFile (Import Text): the file dialog, the import into the working copy,
+        ' then orb Close asks to save, and Yes writes the .ndb that the project opens from again.
+        Dim path = NewProjectPath("i9_geo"), file = IO.Path.GetTempFileName()
+        IO.File.WriteAllLines(file, GeoText)
+        Dim prj As New GeoProject(path, Nothing, New NetistOptions(NetistOptions.ProjectType.Geodetic))
+        prj.Show()
+        Assert.Equal({"Open", "Text File Import"}, Answering(Sub() prj.ImportFile(INetistProject.InputFileType.Text), file, "OK"))
+        Assert.Equal({"Closing i9_geo"}, Answering(AddressOf prj.Close, "Yes"))
+        Using reopened As New GeoProject(path, Nothing, New NetistOptions(path))
+            Dim back = reopened.DataBaseEditor.LoadDataBase()
             Dim st = back.Stations.Rows.Cast(Of StationRow).ToDictionary(Function(s) s.Name, Function(s) s)
             Assert.Equal({"A", "B", "C", "D"}, st.Keys.OrderBy(Function(k) k))
             Assert.True(st("A").Known AndAlso Not st("B").Known)

@@ -38,7 +38,7 @@ Public Class OptionsTests
             s.Name = "S" & i : s.Coordinate1 = coords(i)(0) : s.Coordinate2 = coords(i)(1) : s.Coordinate3 = 100
             t.Add(s)
         Next
-        Assert.Empty(Answering("OK", Sub() prj.DataBaseEditor.UpdateDataBaseTable(t)))
+        Assert.Empty(Answering(Sub() prj.DataBaseEditor.UpdateDataBaseTable(t), "OK"))
     End Sub
 
     Private Shared Function Reload(prj As GeoProject) As StationsTable
@@ -49,22 +49,6 @@ Public Class OptionsTests
 
     Private Shared Function Find(Of T As Control)(form As Form, name As String) As T
         Return CType(form.Controls.Find(name, True).Single, T)
-    End Function
-
-    ' Presses the button "answer" on every message box shown while action runs; returns their captions.
-    Private Shared Function Answering(answer As String, action As Action) As List(Of String)
-        Dim seen As New List(Of Form)
-        Using t As New Timer With {.Interval = 50}
-            AddHandler t.Tick, Sub()
-                                   For Each f In Application.OpenForms.OfType(Of Form).Where(Function(x) x.GetType.Name = "MessageBoxForm" AndAlso Not seen.Contains(x)).ToList
-                                       seen.Add(f)
-                                       f.Controls.OfType(Of Button).First(Function(b) b.Text = answer).PerformClick()
-                                   Next
-                               End Sub
-            t.Start()
-            action()
-        End Using
-        Return seen.Select(Function(f) f.Text).ToList
     End Function
 
     ' Custom.xml beside the test assembly, as beside the exe; the tests that write it put it back.
@@ -98,13 +82,13 @@ Public Class OptionsTests
             Enter(form.txtbox_varDistances, "2.5")
 
             ' Cancel on the question: the dialog stays, back on projected, nothing converted.
-            Assert.Equal({"Coordinate Conversion"}, Answering("Cancel", AddressOf form.btn_ok.PerformClick))
+            Assert.Equal({"Coordinate Conversion"}, Answering(AddressOf form.btn_ok.PerformClick, "Cancel"))
             Assert.True(Find(Of RadioButton)(form, "rb_coordsProjected").Checked)
             Assert.Equal(NetistOptions.CoordinateType.Projected, prj.ProjectOptions.UsedCoordinateType)
             Assert.Equal(Tm87Known(0)(2), Reload(prj)(0).Coordinate1)
 
             Find(Of RadioButton)(form, "rb_coordsGeodetic").Checked = True
-            Answering("OK", AddressOf form.btn_ok.PerformClick)
+            Answering(AddressOf form.btn_ok.PerformClick, "OK")
         End Using
         Dim opts = prj.ProjectOptions
         Assert.Equal(NetistOptions.CoordinateType.Geodetic, opts.UsedCoordinateType)
@@ -130,7 +114,7 @@ Public Class OptionsTests
             Find(Of RadioButton)(form, "rb_coordsProjected").Checked = True
             Find(Of ComboBox)(form, "cmb_usedEllipsoid").SelectedItem = "None"
             Assert.False(Find(Of RadioButton)(form, "rb_coordsGeodetic").Enabled)
-            Assert.Single(Answering("OK", AddressOf form.btn_ok.PerformClick))
+            Assert.Single(Answering(AddressOf form.btn_ok.PerformClick, "OK"))
         End Using
         Assert.Equal(NetistOptions.CoordinateType.Projected, prj.ProjectOptions.UsedCoordinateType)
         Assert.Equal("None", prj.ProjectOptions.UsedEllipsoid.EllipsoidName)
@@ -157,7 +141,7 @@ Public Class OptionsTests
                     ee.Show()
                     ' A name already in the catalogue, in any case, is refused and cleared.
                     Enter(ee.txtbox_name, "grs80")
-                    Assert.Equal({"Ellipsoid"}, Answering("OK", AddressOf ee.btn_edit.PerformClick))
+                    Assert.Equal({"Ellipsoid"}, Answering(AddressOf ee.btn_edit.PerformClick, "OK"))
                     Assert.Equal("", ee.txtbox_name.Text)
                     Assert.False(ee.btn_edit.Enabled)
                     Enter(ee.txtbox_name, "i10 Krassowsky")
@@ -201,7 +185,7 @@ Public Class OptionsTests
                                  ' A right-click on the list: Mono sets the menu's SourceControl (SetSourceControl), then shows it.
                                  GetType(ContextMenuStrip).GetMethod("SetSourceControl", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.cms, {f.lstv_ellipsoids})
                                  f.cms.Show(f.lstv_ellipsoids, Drawing.Point.Empty)
-                                 Return Answering("OK", AddressOf f.DeleteToolStripMenuItem.PerformClick)
+                                 Return Answering(AddressOf f.DeleteToolStripMenuItem.PerformClick, "OK")
                              End Function
                 Assert.Single(delete("GRS80")) ' "Cannot delete predefined Ellipsoids"
                 Assert.Empty(delete("i10 Mine"))
@@ -262,7 +246,7 @@ Public Class OptionsTests
         GeoStations(prj, Tm87Known.Select(Function(k) New Double() {k(0), k(1)}).ToArray)
 
         ' A failed write would show "Cannot Update database..".
-        Assert.Empty(Answering("OK", Sub() prj.DataBaseEditor.CoordinatesConversion(Tm87(prj.ProjectOptions), 1)))
+        Assert.Empty(Answering(Sub() prj.DataBaseEditor.CoordinatesConversion(Tm87(prj.ProjectOptions), 1), "OK"))
         Dim rows = Reload(prj)
         For i = 0 To 1
             Assert.Equal(Tm87Known(i)(2), rows(i).Coordinate1, 3)
@@ -271,7 +255,7 @@ Public Class OptionsTests
             Assert.Equal(100, rows(i).Coordinate3)
         Next
 
-        Assert.Empty(Answering("OK", Sub() prj.DataBaseEditor.CoordinatesConversion(Tm87(prj.ProjectOptions), 0)))
+        Assert.Empty(Answering(Sub() prj.DataBaseEditor.CoordinatesConversion(Tm87(prj.ProjectOptions), 0), "OK"))
         rows = Reload(prj)
         For i = 0 To 1
             ' 0.05 mm of rounding is below 1e-9 degrees.

@@ -65,6 +65,71 @@ Public Class ProjectJobsTests
         Directory.Delete(dir, True)
     End Sub
 
+    ' Job 1 from the second start on: Mono saves the untouched projects folder setting empty, and
+    ' the start's fallback must be a folder where New Project can make the project.
+    <Fact>
+    Public Sub NewProject_AfterTheProjectsFolderWasSavedEmpty_IsMadeInTheStartsFallback()
+        Dim settings = NetistFull.My.MySettings.Default
+        Dim saved = settings.DefaultFilePath
+        settings.DefaultFilePath = ""
+        Try
+            Using form As New MainFormV2(), dlg As New AddNewProject()
+                form.Show()
+                dlg.Show()
+                Ctl(Of TextBox)(dlg, "txtbox_name").Text = "i16_" & Guid.NewGuid().ToString("N")
+                Ctl(Of Button)(dlg, "btn_ok").PerformClick()
+                Assert.True(File.Exists(dlg.ProjectPath & ".nex") AndAlso File.Exists(dlg.ProjectPath & ".ndb"))
+                Application.OpenForms.OfType(Of DodosProject).Single(Function(p) p.ProjectFilePath = dlg.ProjectPath).Close()
+                Directory.Delete(Path.GetDirectoryName(dlg.ProjectPath), True)
+                form.Close()
+            End Using
+        Finally
+            settings.DefaultFilePath = saved
+        End Try
+    End Sub
+
+    ' Job 2: Load of a project made with New finds it open, whichever way each built its path.
+    <Fact>
+    Public Sub Load_OfAProjectMadeWithNew_FindsItAlreadyOpen()
+        Dim dir = NewFolder()
+        Using form As New MainFormV2(), dlg As New AddNewProject()
+            form.Show()
+            dlg.Show(form)
+            Ctl(Of TextBox)(dlg, "txtbox_directory").Text = dir
+            Ctl(Of TextBox)(dlg, "txtbox_name").Text = "p"
+            Ctl(Of Button)(dlg, "btn_ok").PerformClick()
+            Assert.Equal(2, Answering(AddressOf form.ribbtn_project_load.PerformClick, Path.Combine(dir, "p", "p.nex"), "OK").Count)
+            Assert.Single(form.MdiChildren)
+            form.Close()
+        End Using
+        Directory.Delete(dir, True)
+    End Sub
+
+    ' Jobs 5, 7: Exit answered No on one changed project and Cancel on the next keeps both open
+    ' with their working copies; these go only when the windows really close.
+    <Fact>
+    Public Sub Exit_CancelledAtTheSecondProject_KeepsBothWorkingCopies()
+        Dim dir = NewFolder()
+        Using form As New MainFormV2()
+            form.Show()
+            Dim prjs = {"a", "b"}.Select(Function(n) New GeoProject(Path.Combine(dir, n), form, New NetistOptions(NetistOptions.ProjectType.Horizontal))).ToList
+            For Each prj In prjs
+                prj.Show()
+                Dim ds = prj.DataBaseEditor.LoadDataBase()
+                Station(ds, "A", 5000, 1000)
+                prj.DataBaseEditor.UpdateDatabase(ds)
+            Next
+            Assert.Equal(2, Answering(AddressOf form.Close, "No", "Cancel").Count)
+            For Each prj In prjs
+                Assert.True(File.Exists(prj.ProjectFilePath & ".nwd"))
+                prj.SaveNetistProject()
+            Next
+            form.Close()
+            Assert.Equal({False, False}, prjs.Select(Function(p) File.Exists(p.ProjectFilePath & ".nwd")))
+        End Using
+        Directory.Delete(dir, True)
+    End Sub
+
     ' Jobs 2, 3, 8: data written through the editor, saved, and read back by a new project on the same path.
     <Fact>
     Public Sub GeodeticData_SavedAndReopened_IsReadBackAndDrawn()

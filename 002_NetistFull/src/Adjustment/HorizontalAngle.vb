@@ -306,7 +306,7 @@ Public Class HorizontalAngle
                 coeff = GeodeticLinearization(data, True)
             Case Adjustment.Dimension.Projected2D
                 stpDim = 2
-                coeff = PlanarLinearization(data)
+                coeff = PlanarLinearization(data, True)
             Case Else
                 Exit Sub
         End Select

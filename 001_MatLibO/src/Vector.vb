@@ -279,7 +279,7 @@ Public Class Vector
         Dim vectorData As Double() = _data
 
         Try
-            Dim s = vectorData(0).ToString()
+            Dim s = (0.0#).ToString(format)
         Catch ex As Exception
             Throw New Exception("Wrong format entered")
         End Try

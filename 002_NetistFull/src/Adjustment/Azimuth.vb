@@ -95,7 +95,7 @@ Public Class Azimuth
         Coeff(5) = -Coeff(1) * Math.Cos(Aj) * temp
         '***********************************************************
         If onlyCoeffs Then Return Coeff
-        ' NOTE: azimuth results are converted to gons but are added with centesimal seconds
+        ' NOTE: azimuth results are converted to gons; the reduction in centesimal seconds is converted to gons before it is added
         Dim resid As Double = 0
         ' ctR is reused here as radians to gons, no longer radians to cc.
         ctR = 200 / Math.PI
@@ -105,7 +105,7 @@ Public Class Azimuth
         ' _reduction keeps its previous value, which is 0 if it was never set.
         If data.Deflections.TryGetValue(_conn(0), deflection) Then
             resid = resid + Me.DeflectionReduction(deflection(0), deflection(1),
-                                                   coord(0), Vij)
+                                                   coord(0), Vij) / 10000
         End If
         If (Math.Abs(resid + 400)) < (Math.Abs(resid)) Then
             resid = resid + 400
@@ -122,7 +122,7 @@ Public Class Azimuth
         ' The vertical angle is turned into a zenith distance.
         uij = Math.PI / 2 - uij
         Dim centToRad As Double = Math.PI / 200
-        Dim sToCs As Double = 400 * 10
+        Dim sToCs As Double = 400.0R * 10000.0R / (360.0R * 3600.0R)
         deflecNS = deflecNS * sToCs
         deflecWE = deflecWE * sToCs
         ' The direction term uses the observed azimuth, converted from gons to radians, rather
@@ -197,7 +197,7 @@ Public Class Azimuth
     Public Overrides ReadOnly Property AdjustedValue As Double
         Get
             ' Adds the deflection reduction stored by the last full linearisation.
-            Return (MyBase.AdjustedValue + Me._reduction)
+            Return (MyBase.AdjustedValue + Me._reduction / 10000)
         End Get
     End Property
 End Class

@@ -78,9 +78,9 @@ Public Class CoordinateConstraints
         Dim isfixed As Boolean = proc.ProcessData.Stations(stationId).StationState = Station.State.ControlWithAprioriSd
 
         Dim newC As New CoordinateObservation(stationId, coordType, data, Not isfixed)
-        ' This observation is a separate instance from newC, which is the one kept in
+        ' This observation is the same instance as newC, which is the one kept in
         ' _weightedCoords.
-        data.Observations.Add(New CoordinateObservation(stationId, coordType, data, Not isfixed))
+        data.Observations.Add(newC)
         _weightedCoords.Add(newC)
     End Sub
 

@@ -22,8 +22,8 @@ Public Class Ellipse
         _semiB = Math.Sqrt(Math.Max(b - c, 0) * scaler)
         ' Azinuth
         b = varN - varE
-        ' When varN and varE differ by at most 1e-8, the azimuth is 0 whatever varNE is.
-        If (Math.Abs(b) > a) Then
+        ' When varN and varE differ by at most 1e-8 and varNE is at most 1e-8 in size, the azimuth is 0.
+        If (Math.Abs(b) > a OrElse Math.Abs(varNE) > a) Then
             _azimuth = 0.5 * Math.Atan2(2 * varNE, b)
         Else
             _azimuth = 0

@@ -23,7 +23,7 @@ Public Class HeightDifference
         ' Vertical component of the slope distance, plus instrument height, minus target height.
         ' At a zenith of 100 gon the cosine is zero and only ih - th remains.
         _obsValue = slopeValue * Math.Cos(zmuthRad) + ih - th
-        _obsStd = Math.Pow(slopeStd * Math.Sin(zmuthRad), 2) + Math.Pow(gonToRad * zenithStd * slopeValue * Math.Cos(zmuthRad), 2)
+        _obsStd = Math.Sqrt(Math.Pow(slopeStd * Math.Cos(zmuthRad), 2) + Math.Pow(gonToRad * zenithStd * slopeValue * Math.Sin(zmuthRad), 2)) * 100.0
     End Sub
 #End Region
 

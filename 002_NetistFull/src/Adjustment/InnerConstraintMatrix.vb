@@ -94,9 +94,11 @@ Public Class InnerConstraintMatrix
             t.Add(NcartToLoc.Data(1))
         End If
         _transMat = t.ToArray()
-        ' _rotMat and _scaleMat stay Nothing when their flag is off.
+        ' _rotMat is empty and _scaleMat stays Nothing when their flag is off.
         If ic.RotationUp Then
             _rotMat = {NcartToLoc.Data(2)}
+        Else
+            _rotMat = New Double()() {}
         End If
         If ic.Scale Then
             _scaleMat = NcartToLoc.Data(3)

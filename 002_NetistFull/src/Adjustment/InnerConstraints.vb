@@ -392,7 +392,7 @@ Public Class InnerConstraints : Inherits NetworkConstraints
         '3. First Loop
         For iStat As Integer = 0 To stations.Count - 1
             Dim stat As Station = stations(iStat)
-            Dim cov As New Matrix(2, 2)
+            Dim cov As New Matrix(obsPerStation - 1, obsPerStation - 1)
             'Reduce coordinates
             Reduced(iStat) = RotMat * New Vector(ReduceStationCoordinates(stat), Vector.Type.Column)
             'Contruct ICM for iStat

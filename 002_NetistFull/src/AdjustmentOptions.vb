@@ -1,3 +1,4 @@
+Imports System.Globalization
 Imports System.Xml.Linq
 
 ''' <summary>
@@ -38,7 +39,7 @@ Public Class AdjustmentOptions
         End If
         ' crit is reused for every Double setting below.
         Dim crit As Double
-        If Double.TryParse(x.Element("IterCrit").Value, crit) Then
+        If Double.TryParse(x.Element("IterCrit").Value, NumberStyles.Float, CultureInfo.InvariantCulture, crit) Then
             Me.IterationCriterion = crit
         Else
             Me.IterationCriterion = 0.001
@@ -46,24 +47,24 @@ Public Class AdjustmentOptions
         ' Only the exact text "True", as CreateXml writes it, gives True; "true" or any other text
         ' gives False.
         Me.UseAposteriori = If(x.Element("UseApost").Value = "True", 1, 0)
-        If Double.TryParse(x.Element("FAlpha").Value, crit) Then
+        If Double.TryParse(x.Element("FAlpha").Value, NumberStyles.Float, CultureInfo.InvariantCulture, crit) Then
             Me.FTestAlpha = crit
         Else
             Me.FTestAlpha = 0.05
         End If
-        If Double.TryParse(x.Element("TAlpha").Value, crit) Then
+        If Double.TryParse(x.Element("TAlpha").Value, NumberStyles.Float, CultureInfo.InvariantCulture, crit) Then
             Me.TTestAlpha = crit
         Else
             Me.TTestAlpha = 0.001
         End If
-        If Double.TryParse(x.Element("EllipseConf").Value, crit) Then
+        If Double.TryParse(x.Element("EllipseConf").Value, NumberStyles.Float, CultureInfo.InvariantCulture, crit) Then
             Me.EllipseConfidence = crit
         Else
             Me.EllipseConfidence = 0.39
         End If
         ' Same rule as UseApost: only the exact text "True" gives True.
         Me.SolveGpsParameters = If(x.Element("SolveGpsPars").Value = "True", 1, 0)
-        If Double.TryParse(x.Element("RefractionCoeff").Value, crit) Then
+        If Double.TryParse(x.Element("RefractionCoeff").Value, NumberStyles.Float, CultureInfo.InvariantCulture, crit) Then
             Me.RefractionCoeff = crit
         Else
             Me.RefractionCoeff = 0.07

@@ -404,7 +404,7 @@ Partial Class AdjustmentResults
         MyBuilder.Append(String.Format("<td style= text-align:center>{0}</td>", (_dataD.respar + OutlierCount).ToString))
         MyBuilder.Append(String.Format("<td style= text-align:center>{0}</td>", (_dataD.resskap22 * _dataD.resf + MysumCv * _dataD.resgrp2).ToString("0.0000")))
         MyBuilder.Append(String.Format("<td style= text-align:center>{0}</td>", (_dataD.resf).ToString("0.00")))
-        MyBuilder.Append(String.Format("<td style= text-align:center>{0}</td>", (_dataD.resskap22 * _dataD.resf / _dataD.resf).ToString("0.0000")))
+        MyBuilder.Append(String.Format("<td style= text-align:center>{0}</td>", If(_dataD.resf <> 0, ((_dataD.resskap22 * _dataD.resf + MysumCv * _dataD.resgrp2) / _dataD.resf).ToString("0.0000"), "-")))
         MyBuilder.Append("</tr>")
         MyBuilder.Append("</table>")
 

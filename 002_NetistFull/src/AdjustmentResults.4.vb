@@ -141,6 +141,11 @@ Partial Friend Class AdjustmentResults
                     lv_obsAdj.Items(count).SubItems.Add(_dataD.resw(i))
                     lv_obsAdj.Items(count).SubItems.Add(Math.Round(_dataD.resxa(i), 3))
                     lv_obsAdj.Items(count).SubItems.Add(_dataD.resOrtho1(count).ToString(mF))
+                    If Double.IsNaN(_dataD.resOrtho2(count)) Then
+                        lv_obsAdj.Items(count).SubItems.Add("-")
+                    Else
+                        lv_obsAdj.Items(count).SubItems.Add(_dataD.resOrtho2(count).ToString(mF))
+                    End If
                     count += 1
                 End If
             Next

@@ -136,9 +136,9 @@ Partial Friend Class AdjustmentResults
 				gpsBaselineCount += 1
 			End If
 		Next
-		' Each GNSS baseline counts twice here, so 10 terrestrial observations and 3 baselines are
-		' reported as 16.
-		htmlbuilder.Append(String.Format("<tr><td>Number of observations</td><td>{0}</td></tr>",terrestrialObservationsCount + 2*gpsBaselineCount))
+		' Each GNSS baseline counts three times here, so 10 terrestrial observations and 3 baselines are
+		' reported as 19.
+		htmlbuilder.Append(String.Format("<tr><td>Number of observations</td><td>{0}</td></tr>",terrestrialObservationsCount + 3*gpsBaselineCount))
 		Dim _NumOfPar As Integer
 		'Gps Parameter set included in the normal system as a set of nuissances
 		If includedGpsParameterSet Then

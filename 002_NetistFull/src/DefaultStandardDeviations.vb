@@ -23,18 +23,18 @@ Public Class DefaultStandardDeviations
         LevellingSd = _Sd01
     End Sub
     ''' <summary>
-    ''' Every child element must exist, or .Value throws. Text converts to Double with the current
-    ''' culture.
+    ''' Every child element must exist, or .Value throws. Text converts to Double in XML
+    ''' invariant form.
     ''' </summary>
     Public Sub New(ByVal x As XElement)
-        DirectionSd = x.Element("DrSd").Value
-        HorizontalAngleSd = x.Element("HaSd").Value
-        DistanceSd = x.Element("DsSd").Value
-        DistancePpm = x.Element("DsPpm").Value
-        ZenithAngleSd = x.Element("ZaSd").Value
-        AzimuthSd = x.Element("AzimSd").Value
-        GpsBaselineSd = x.Element("GpsSd").Value
-        LevellingSd = x.Element("LevSd").Value
+        DirectionSd = System.Xml.XmlConvert.ToDouble(x.Element("DrSd").Value)
+        HorizontalAngleSd = System.Xml.XmlConvert.ToDouble(x.Element("HaSd").Value)
+        DistanceSd = System.Xml.XmlConvert.ToDouble(x.Element("DsSd").Value)
+        DistancePpm = System.Xml.XmlConvert.ToDouble(x.Element("DsPpm").Value)
+        ZenithAngleSd = System.Xml.XmlConvert.ToDouble(x.Element("ZaSd").Value)
+        AzimuthSd = System.Xml.XmlConvert.ToDouble(x.Element("AzimSd").Value)
+        GpsBaselineSd = System.Xml.XmlConvert.ToDouble(x.Element("GpsSd").Value)
+        LevellingSd = System.Xml.XmlConvert.ToDouble(x.Element("LevSd").Value)
     End Sub
     ''' <summary>
     ''' Element names must match those read by the XElement constructor. Doubles are written in XML

@@ -484,7 +484,7 @@ Public Class DodosDataInput
     End Sub
 
     Private Sub dgv_DMS_CellFormatting(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellFormattingEventArgs)
-        If (e.ColumnIndex = 5 Or e.ColumnIndex = 6) AndAlso e.Value IsNot Nothing Then
+        If (e.ColumnIndex = 5 Or e.ColumnIndex = 6) AndAlso e.Value IsNot Nothing AndAlso Not IsDBNull(e.Value) Then
             Dim value As Double = CDbl(e.Value)
             e.Value = Degree.Deg2Dms(value, 5)
             ' Setting FormattingApplied stops the grid from applying the column's Format string

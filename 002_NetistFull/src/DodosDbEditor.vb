@@ -70,11 +70,14 @@ Public Class DodosDbEditor
                 Using transaction = conn.BeginTransaction
                     Dim Adapters As New Dictionary(Of INetistTable, SQLiteDataAdapter)
                     For Each t As INetistTable In ds.Tables
+                        Dim ad = t.BuildDatabaseAdapter(conn, transaction, True)
+                        ad.AcceptChangesDuringUpdate = False
                         Adapters.Add(
                             t,
-                            t.BuildDatabaseAdapter(conn, transaction, True)
+                            ad
                         )
                     Next
+                    Dim added = ds.Tables.Cast(Of DataTable).SelectMany(Function(dt) dt.Select(String.Empty, String.Empty, DataViewRowState.Added)).ToList()
                     Try
                         For Each dt As DataTable In Adapters.Keys
                             ' Child deletions go first so no row is left pointing at a station.
@@ -87,14 +90,21 @@ Public Class DodosDbEditor
                         ' before any station is deleted.
                         For Each dt As DataTable In Adapters.Keys 'update all modified before stations deleted (constraint)
                             If Not dt Is ds.Stations Then
-                                Adapters(dt).Update(dt) 'update
+                                Adapters(dt).Update(dt.Select(String.Empty, String.Empty, DataViewRowState.Added Or DataViewRowState.ModifiedCurrent)) 'update
                             End If
                         Next
                         Adapters(ds.Stations).Update(ds.Stations.Select(String.Empty, String.Empty, DataViewRowState.Deleted)) 'delete stations
                         transaction.Commit()
+                        ds.AcceptChanges()
                     Catch ex As SQLiteException
                         MsgBox("Cannot Update database..", MsgBoxStyle.Critical, "SQLite Error")
                         transaction.Rollback()
+                        ' An insert accepts its row to take the new ID, so rows added before the
+                        ' failure are marked added again.
+                        For Each r In added
+                            r.AcceptChanges()
+                            r.SetAdded()
+                        Next
                     Finally
                         For Each adpt In Adapters
                             adpt.Value.Dispose()

@@ -146,16 +146,17 @@ Public Class DodosProject
             Exit Sub
         End If
 
+        Dim countkl As Integer = 0
         For l = 0 To j - 1
-            ' This message is shown only when the number of unconnected stations equals the number
-            ' of known stations and one of those unconnected stations is a reference station.
-            If countl = countk Then
-                If stations_notinsys_bool(l) = True And stations_known_bool(l) = True Then
-                    MessageBox.Show("All reference stations are not connected to observations." & vbNewLine & "No approximate values can be computed!", "Notice", MessageBoxButtons.OK, MessageBoxIcon.Warning)
-                    Exit Sub
-                End If
+            ' This message is shown only when every reference station is unconnected.
+            If stations_notinsys_bool(l) = True And stations_known_bool(l) = True Then
+                countkl = countkl + 1
             End If
         Next
+        If countkl = countk Then
+            MessageBox.Show("All reference stations are not connected to observations." & vbNewLine & "No approximate values can be computed!", "Notice", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            Exit Sub
+        End If
 
         Dim z As Integer
         Dim b As Boolean

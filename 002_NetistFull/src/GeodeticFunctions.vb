@@ -223,7 +223,7 @@ Public Class GeodeticFunctions
             teta = Math.Atan(Math.Abs(_dy / _dx))
             If (_dx > 0 And _dy > 0) Then
                 teta *= 1
-            ElseIf (_dx < 0 And _dy > 0) Then
+            ElseIf (_dx < 0 And _dy >= 0) Then
                 teta = Math.PI - teta
             ElseIf (_dx < 0 And _dy < 0) Then
                 teta += Math.PI

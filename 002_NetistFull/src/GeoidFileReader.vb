@@ -54,9 +54,10 @@ Public Class GeoidFileReader
                 Dim readVal As Double 'Temporarily holds a value parsed from TryParse method.
                 Dim i As Integer = 0 'Counter.
                 While Not geoidReader.EndOfStream
-                    ' There is one height per line, parsed with the current culture. Any blank or
-                    ' non-numeric line rejects the whole file.
-                    If Not Double.TryParse(geoidReader.ReadLine, readVal) Then
+                    ' There is one height per line, parsed with the invariant culture, then with the
+                    ' current culture. Any blank or non-numeric line rejects the whole file.
+                    Dim line As String = geoidReader.ReadLine
+                    If Not Double.TryParse(line, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, readVal) AndAlso Not Double.TryParse(line, readVal) Then
                         Return False
                     End If
                     ' More values than rows*cols raise IndexOutOfRangeException here, which is not

@@ -15,6 +15,7 @@ Public Class Inner
     Private Sub NormalC_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If data.scale = True Then
             chBox_scale.Checked = True
+            lstBox_rankDef.Items.Clear()
             lstBox_rankDef.Items.Add("Vertical Translation")
             lbl_num.Text = "1"
         Else

@@ -352,7 +352,7 @@ Public Class InputDataForm
         ' 2 and 3 are the designer positions of COORD2 and COORD1. Every column removed in
         ' CustomizeViewInRespectToOptions sits after them, so these indices stay valid. The stored
         ' value is decimal degrees.
-        If (e.ColumnIndex = 2 Or e.ColumnIndex = 3) AndAlso e.Value IsNot Nothing Then
+        If (e.ColumnIndex = 2 Or e.ColumnIndex = 3) AndAlso e.Value IsNot Nothing AndAlso Not IsDBNull(e.Value) Then
             Dim degs As Double = CDbl(e.Value)
             e.Value = Degree.Deg2Dms(degs, 5)
             e.FormattingApplied = True

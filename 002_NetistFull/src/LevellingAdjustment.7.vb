@@ -15,6 +15,7 @@ Partial Public Class LevellingAdjustment
         Dim inner As New Inner(Me)
         inner.StartPosition = FormStartPosition.CenterParent
         inner.ShowDialog(_prj)
+        inner.Dispose()
         stp.Start()
 
         If data.innercanceled = True Then Exit Sub

@@ -27,6 +27,7 @@ Partial Public Class LevellingAdjustment
             .StartPosition = FormStartPosition.CenterParent
         }
         nrm.ShowDialog(_prj)
+        nrm.Dispose()
         stp.Start()
 
         ' Any other residentdesm value skips the whole computation and GNSS().

@@ -439,21 +439,23 @@ Public Class MainFormV2
         Dim SaveD As SaveFileDialog
         If Not ActiveProjectExists() Then Return
         SaveD = New SaveFileDialog()
-        SaveD.Filter = "Text files (*.txt)|*.txt"
-        If SaveD.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            If TypeOf Me.ActiveMdiChild Is DodosProject Then
-                Dim nqsExp As New NQLevellingExporter(CType(Me.ActiveMdiChild, DodosProject))
-                ' For levelling projects, AdjustPhase1 runs before export when checkingDB is true.
-                If nqsExp.checkingDB Then
-                    nqsExp.AdjustPhase1()
+        Using SaveD
+            SaveD.Filter = "Text files (*.txt)|*.txt"
+            If SaveD.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                If TypeOf Me.ActiveMdiChild Is DodosProject Then
+                    Dim nqsExp As New NQLevellingExporter(CType(Me.ActiveMdiChild, DodosProject))
+                    ' For levelling projects, AdjustPhase1 runs before export when checkingDB is true.
+                    If nqsExp.checkingDB Then
+                        nqsExp.AdjustPhase1()
+                    End If
+                    nqsExp.ExportNqsText(SaveD.FileName)
+                ElseIf TypeOf Me.ActiveMdiChild Is GeoProject Then
+                    Dim nqsExp As New NetistFull.Adjustment.NormalEquationsExporter(CType(Me.ActiveMdiChild, GeoProject))
+                    nqsExp.WriteNQsToText(SaveD.FileName)
                 End If
-                nqsExp.ExportNqsText(SaveD.FileName)
-            ElseIf TypeOf Me.ActiveMdiChild Is GeoProject Then
-                Dim nqsExp As New NetistFull.Adjustment.NormalEquationsExporter(CType(Me.ActiveMdiChild, GeoProject))
-                nqsExp.WriteNQsToText(SaveD.FileName)
-            End If
 
-        End If
+            End If
+        End Using
     End Sub
     Private Sub ribbtn_neqs_exportXls_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ribbtn_neqs_exportXls.Click
         If Not ActiveProjectExists() Then Return

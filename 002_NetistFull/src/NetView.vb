@@ -88,7 +88,7 @@ Public Class NetView
         center.Y = (maxY + minY) / 2
 
         Dim outHeigth = Me.Height - Me.strip_Lower.Height
-        Dim scrCenter = New Point(Me.Location.X + CInt(Me.Width / 2), Me.Location.Y + CInt(outHeigth / 2))
+        Dim scrCenter = New Point(CInt(Me.Width / 2), CInt(outHeigth / 2))
 
         ' A zero span in one axis gives Infinity there and the other axis wins; a single station
         ' makes both infinite, caught below.
@@ -236,9 +236,9 @@ Public Class NetView
                 Dim dx As Integer = mouseEnd.X - mouseStart.X
                 Dim dy As Integer = mouseEnd.Y - mouseStart.Y
                 Dim tmpCenter = New Point(mouseStart.X + dx / 2, mouseStart.Y + dy / 2)
-                ' Only a box dragged right and down by more than 10 px each way zooms to the box;
-                ' anything else acts as a click zooming 2.5 times.
-                If dx > 10 And dy > 10 Then
+                ' Only a box dragged by more than 10 px each way zooms to the box; anything else,
+                ' a click with no move included, acts as a click zooming 2.5 times.
+                If mouseEnd <> Point.Empty And Math.Abs(dx) > 10 And Math.Abs(dy) > 10 Then
                     dx = Math.Abs(dx)
                     dy = Math.Abs(dy)
                     ' The smaller factor makes the whole box fit. Example: 586x408 and a 117x82
@@ -271,8 +271,8 @@ Public Class NetView
     End Sub
     Private Sub Zoom(ByVal zoomstep As Single, ByVal atPoint As Point, ByVal pt2center As Boolean)
         ' The check runs before multiplying, so the scale can overshoot a limit by one step; once
-        ' outside the range, zooming in either direction stops.
-        If tr.ScaleFactor > 10000000000.0 OrElse tr.ScaleFactor < 0.0000000001 Then Exit Sub
+        ' outside the range, only zooming back toward it is allowed.
+        If (tr.ScaleFactor > 10000000000.0 And zoomstep > 1) OrElse (tr.ScaleFactor < 0.0000000001 And zoomstep < 1) Then Exit Sub
         tr.ScaleFactor *= zoomstep
         ' With screen = T + s*x, scaling T by the step and adding p*(1 - step) keeps the net point
         ' under p fixed. Example: T 100, p 200, step 2 gives T 0, and the point at 200 stays at

@@ -16,7 +16,7 @@ Public Class ScaleView
     Public Sub Paint(gfx As Graphics, tf As GraphTransformation)
         Dim width = GetScaleWidth(tf)
         Dim widthPx = CInt(width * tf.ScaleFactor)
-        gfx.DrawLine(Pens.Black, _pos.X, _pos.Y, widthPx, _pos.Y)
+        gfx.DrawLine(Pens.Black, _pos.X, _pos.Y, _pos.X + widthPx, _pos.Y)
 
         Dim rect As New Rectangle(0, 0, widthPx, 10)
         Dim halfRectWidth = CInt(widthPx / 2)
@@ -38,7 +38,9 @@ Public Class ScaleView
         gfx.DrawPolygon(Pens.Black, left)
         gfx.FillPolygon(Brushes.Black, right)
         gfx.FillPolygon(Brushes.White, left)
-        gfx.DrawString("N", New Font("Microsoft Sans Serif", 15), Brushes.Black, 5, -70)
+        Using northFont As New Font("Microsoft Sans Serif", 15)
+            gfx.DrawString("N", northFont, Brushes.Black, 5, -70)
+        End Using
 
         rect.Width = halfRectWidth
         rect.Height = 5

@@ -193,9 +193,13 @@ Public Class NetistDatabaseEditor
                     ' Only tables with at least one added, modified or deleted row get an adapter,
                     ' so an unchanged dataset opens no adapters and commits nothing.
                     If CType(t, DataTable).AsEnumerable.Any(Function(r) Not (r.RowState = DataRowState.Unchanged)) Then
-                        adapters.Add(t, t.BuildDatabaseAdapter(conn, Transaction, True))
+                        Dim tableAdapter = t.BuildDatabaseAdapter(conn, Transaction, True)
+                        ' Rows keep their pending state until the whole transaction commits.
+                        tableAdapter.AcceptChangesDuringUpdate = False
+                        adapters.Add(t, tableAdapter)
                     End If
                 Next
+                Dim added = ds.Tables.Cast(Of DataTable).SelectMany(Function(t) t.Select(String.Empty, String.Empty, DataViewRowState.Added)).ToList()
 
                 Try
 
@@ -219,7 +223,7 @@ Public Class NetistDatabaseEditor
                     End If
                     For Each t As DataTable In adapters.Keys
                         If Not t Is ds.Stations Then
-                            adapters(t).Update(t)
+                            adapters(t).Update(t.Select(String.Empty, String.Empty, DataViewRowState.Added Or DataViewRowState.ModifiedCurrent))
 
                         End If
                     Next
@@ -230,6 +234,7 @@ Public Class NetistDatabaseEditor
                     ' With no adapters there is nothing to commit, and HasChanges stays as it was.
                     If adapters.Count > 0 Then
                         Transaction.Commit()
+                        ds.AcceptChanges()
                         Me.project.HasChanges = True
                     End If
 
@@ -237,6 +242,12 @@ Public Class NetistDatabaseEditor
                     MsgBox("Cannot Update database..", MsgBoxStyle.Critical, "SQLite Error")
 
                     Transaction.Rollback()
+                    ' An insert accepts its row to take the new ID, so rows added before the
+                    ' failure are marked added again.
+                    For Each r In added
+                        r.AcceptChanges()
+                        r.SetAdded()
+                    Next
 
                 Finally
                     For Each a In adapters.Values

@@ -97,9 +97,9 @@ Public Class GpsLevellingSetTable : Inherits ObservationSetTable
     End Sub
 
     Public Sub Remove(ByVal row As GpsLevellingSetRow)
-        ' Rows.Remove accepts the removal at once, so a later adapter Update sends no DELETE for
+        ' Delete marks a loaded row as Deleted, so a later adapter Update sends a DELETE for
         ' this row.
-        Rows.Remove(CType(row, DataRow))
+        row.Delete()
     End Sub
 
     Public Function GetNewGpsLevellingSet() As GpsLevellingSetRow

@@ -59,9 +59,9 @@ Public Class LevellingSetTable : Inherits ObservationSetTable
     End Sub
 
     Public Sub Remove(ByVal row As LevellingSetRow)
-        ' Rows.Remove accepts the removal at once, so a later adapter Update sends no DELETE for
+        ' Delete marks the row as deleted, so a later adapter Update sends a DELETE for
         ' this row.
-        Rows.Remove(CType(row, DataRow))
+        row.Delete()
     End Sub
 
     Public Function GetNewLevellingSet() As LevellingSetRow

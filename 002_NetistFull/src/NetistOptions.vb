@@ -129,12 +129,12 @@ Public Class NetistOptions
             If Not System.Enum.TryParse(.Element("HeightMode").Value, Me.HeightMode) Then parsed = True
             If Not System.Enum.TryParse(.Element("LevellingSdType").Value, Me.UsedLevellingSdType) Then parsed = True
             If Not System.Enum.TryParse(.Element("GpsLevellingModel").Value, Me.UsedGpsLevellingModel) Then parsed = True
-            If Not System.Double.TryParse(.Element("LevellingAcc").Value, Me.LevellingAccuracy) Then Me.LevellingAccuracy = 0.01
-            If Not System.Double.TryParse(.Element("DefaultGeoidHeightAcc").Value, Me.DefaultGeoidHeightAcc) Then Me.DefaultGeoidHeightAcc = 0.5
+            If Not System.Double.TryParse(.Element("LevellingAcc").Value, System.Globalization.NumberStyles.Float Or System.Globalization.NumberStyles.AllowThousands, System.Globalization.CultureInfo.InvariantCulture, Me.LevellingAccuracy) Then Me.LevellingAccuracy = 0.01
+            If Not System.Double.TryParse(.Element("DefaultGeoidHeightAcc").Value, System.Globalization.NumberStyles.Float Or System.Globalization.NumberStyles.AllowThousands, System.Globalization.CultureInfo.InvariantCulture, Me.DefaultGeoidHeightAcc) Then Me.DefaultGeoidHeightAcc = 0.5
             ' Optional element: files without it get 1.0.
             Dim xScaleFact As XElement = .Element("AverageScaleFactor")
             Me.AverageScaleFactor = 1.0
-            If xScaleFact IsNot Nothing Then System.Double.TryParse(xScaleFact.Value, Me.AverageScaleFactor)
+            If xScaleFact IsNot Nothing Then System.Double.TryParse(xScaleFact.Value, System.Globalization.NumberStyles.Float Or System.Globalization.NumberStyles.AllowThousands, System.Globalization.CultureInfo.InvariantCulture, Me.AverageScaleFactor)
             Me.GeoidFilePath = .Element("GeoidFilePath").Value
         End With
         Me.AprioriVariances = New VarianceGroups(xRoot.Element("AprioriVar"))

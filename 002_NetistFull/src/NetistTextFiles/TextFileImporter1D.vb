@@ -70,8 +70,9 @@ Namespace NetistTextFiles
         End Sub
 
         Private Sub ImportFromTxt(ByVal filepath As String)
-            ' Each import starts with a fresh reader.
+            ' Each import starts with a fresh reader and an empty error log.
             lr = New LineReader
+            errors.Clear()
             Using oParser As New Microsoft.VisualBasic.FileIO.TextFieldParser(filepath)
                 Dim chrSeparator() As Char = {" "c, vbTab}
                 Dim lineNum As Integer = 0

@@ -49,6 +49,7 @@ Namespace NetistTextFiles
 
             If dlgResult <> DialogResult.Cancel Then
                 exStations.Clear()
+                errors.Clear()
                 ' Deleted rows are skipped because their field values can't be read. Add throws if
                 ' two live stations have names that differ only in case.
                 For Each row As StationRow In ds.Stations.Rows

@@ -192,11 +192,11 @@ Public Class OptionsForm
 
         If prevCoordType <> _nOpt.UsedCoordinateType Then
             If Not ConfirmCoordinatesConversion(prevCoordType) Then
-                ' The two radio buttons form one pair, so flipping both restores the previous
-                ' choice. Their CheckedChanged handler also writes the old coordinate type back
-                ' into _nOpt, and returning keeps the dialog open.
-                rb_coordsGeodetic.Checked = Not rb_coordsGeodetic.Checked
-                rb_coordsProjected.Checked = Not rb_coordsProjected.Checked
+                ' The two radio buttons form one pair, so setting each from the previous type
+                ' restores the previous choice. Their CheckedChanged handler also writes the old
+                ' coordinate type back into _nOpt, and returning keeps the dialog open.
+                rb_coordsGeodetic.Checked = (prevCoordType = NetistOptions.CoordinateType.Geodetic)
+                rb_coordsProjected.Checked = (prevCoordType = NetistOptions.CoordinateType.Projected)
                 Return
             End If
         End If

@@ -26,8 +26,10 @@ Public Class PartialInner
             ' Setting Checked raises CheckedChanged, which writes the same value back to
             ' data.scale.
             chBox_scale.Checked = True
+            lstBox_rankDef.Items.Clear()
             lstBox_rankDef.Items.Add("Vertical Translation")
-            lbl_num.Text = "1"
+            lstBox_rankDef.Items.Add("Scale")
+            lbl_num.Text = "2"
         Else
             chBox_scale.Checked = False
             lstBox_rankDef.Items.Add("Vertical Translation")
@@ -94,7 +96,8 @@ Public Class PartialInner
             data.scale = True
             lstBox_rankDef.Items.Clear()
             lstBox_rankDef.Items.Add("Vertical Translation")
-            lbl_num.Text = "1"
+            lstBox_rankDef.Items.Add("Scale")
+            lbl_num.Text = "2"
         Else
             data.scale = False
             lstBox_rankDef.Items.Clear()

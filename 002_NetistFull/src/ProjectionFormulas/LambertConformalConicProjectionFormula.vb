@@ -44,6 +44,9 @@ Public Class LambertConformalConicProjectionFormula
             coneFactor = m1 / (n * Math.Pow(t1, n))
         End If
         po = ellipsoid.a * coneFactor * Math.Pow(t0, n)
+        If type = StandardParallels.SP1 Then
+            po *= scaleFactor
+        End If
     End Sub
 
     Public Overrides Function DirectFunction(f As Double, l As Double) As Double()

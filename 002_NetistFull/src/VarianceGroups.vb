@@ -1,3 +1,4 @@
+Imports System.Globalization
 Imports System.Xml.Linq
 
 ''' <summary>
@@ -61,7 +62,7 @@ Public Class VarianceGroups
     ''' </summary>
     Private Sub TryParseVariance(value As String, ByRef variance As Double)
         Dim res As Double
-        If Double.TryParse(value, res) AndAlso res > 0 Then
+        If Double.TryParse(value, NumberStyles.Float Or NumberStyles.AllowThousands, CultureInfo.InvariantCulture, res) AndAlso res > 0 Then
             variance = res
         Else
             variance = 1

@@ -282,7 +282,7 @@ Public Class VcEResults
             sb.Append(String.Format("<td>{0}</td><td>{1:0.0000}</td><td>{2:0.0000}</td>",
                                     Adjustment.Observation.GetObsTypeDescription(key),
                                     Me.compVars(key), Me.GetPreviousVariance(key)))
-            sb.Append("<tr>")
+            sb.Append("</tr>")
         Next
 
         sb.Append("</table>")

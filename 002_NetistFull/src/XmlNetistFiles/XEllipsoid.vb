@@ -10,8 +10,8 @@ Public Class XEllipsoid
 
     Public Sub New(e As XElement)
         name = e.Attribute("Name").Value
-        a = e.Element("A").Value
-        invF = e.Element("INVF").Value
+        a = Double.Parse(e.Element("A").Value, System.Globalization.CultureInfo.InvariantCulture)
+        invF = Double.Parse(e.Element("INVF").Value, System.Globalization.CultureInfo.InvariantCulture)
     End Sub
 
     Public Function CreateXml() As XElement

@@ -115,10 +115,11 @@ Public MustInherit Class XProjection
 
     Public Sub New(x As XElement)
         name = x.Attribute("Name").Value
-        ' These rely on implicit string-to-number conversion. A missing element or non-numeric
-        ' text throws, and FE and FN are Integer, so a fractional offset is rounded.
-        cp = x.Element("CP").Value
-        cm = x.Element("CM").Value
+        ' CP and CM are parsed with the invariant culture; FE and FN rely on implicit string-to-number
+        ' conversion. A missing element or non-numeric text throws, and FE and FN are Integer, so a
+        ' fractional offset is rounded.
+        cp = Double.Parse(x.Element("CP").Value, System.Globalization.CultureInfo.InvariantCulture)
+        cm = Double.Parse(x.Element("CM").Value, System.Globalization.CultureInfo.InvariantCulture)
         FE = x.Element("FE").Value
         FN = x.Element("FN").Value
     End Sub

@@ -24,7 +24,7 @@ Public MustInherit Class XProjectionWithScale
     Public Sub New(x As XElement)
         MyBase.New(x)
         ' SF is required for scaled types; a file without it throws.
-        k0 = x.Element("SF").Value
+        k0 = System.Xml.XmlConvert.ToDouble(x.Element("SF").Value)
     End Sub
 
     Public Overrides Function CreateXml() As XElement

@@ -19,6 +19,7 @@ Public Class XmlFilesPE
     Private Shared ReadOnly customXmlPath As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "EllipsoidsAndProjections/Custom.xml")
     Private buildInDoc As XDocument
     Private customDoc As XDocument
+    Private customLoadFailed As Boolean
 
     ''' <summary>
     ''' Returns a reference to the custom xml document
@@ -35,8 +36,11 @@ Public Class XmlFilesPE
     End Sub
 
     Public Sub SaveCustomXmlDoc()
-        ' This overwrites the file with the in-memory document. If loading failed, that is the
-        ' empty skeleton built in GetCustomXmlDoc.
+        ' This overwrites the file with the in-memory document. If the file did not exist, that is
+        ' the empty skeleton built in GetCustomXmlDoc; an existing file that failed to load is kept.
+        If Me.customLoadFailed AndAlso IO.File.Exists(customXmlPath) Then
+            Exit Sub
+        End If
         Me.customDoc.Save(customXmlPath)
     End Sub
     ''' <summary>
@@ -54,6 +58,7 @@ Public Class XmlFilesPE
             ' yet, and the message is shown in every case.
             Me.customDoc = XDocument.Load(customXmlPath)
         Catch ex As Exception
+            Me.customLoadFailed = IO.File.Exists(customXmlPath)
             MsgBox("Invalid File", MsgBoxStyle.Critical, "Xml Files")
             Dim doc As New XDocument(New XDeclaration("1.0", "utf-8", Nothing))
             Dim data As New XElement("Data")
@@ -224,28 +229,30 @@ Public Class XmlFilesPE
             End Using
         End Using
 
-        Using strr As New IO.StreamReader(customXmlPath)
-            Using reader = XmlReader.Create(strr)
-                reader.MoveToContent()
+        If IO.File.Exists(customXmlPath) Then
+            Using strr As New IO.StreamReader(customXmlPath)
+                Using reader = XmlReader.Create(strr)
+                    reader.MoveToContent()
 
-                'Projections
-                reader.ReadToFollowing("Projections")
-                If reader.ReadToDescendant("Projection") Then
-                    Do
-                        projections.Add(reader.GetAttribute("Name"))
-                    Loop While reader.ReadToNextSibling("Projection")
-                End If
+                    'Projections
+                    reader.ReadToFollowing("Projections")
+                    If reader.ReadToDescendant("Projection") Then
+                        Do
+                            projections.Add(reader.GetAttribute("Name"))
+                        Loop While reader.ReadToNextSibling("Projection")
+                    End If
 
 
-                'Ellipsoids
-                reader.ReadToFollowing("Ellipsoids")
-                If reader.ReadToDescendant("Ellipsoid") Then
-                    Do
-                        ellipsoids.Add(reader.GetAttribute("Name"))
-                    Loop While reader.ReadToNextSibling("Ellipsoid")
-                End If
+                    'Ellipsoids
+                    reader.ReadToFollowing("Ellipsoids")
+                    If reader.ReadToDescendant("Ellipsoid") Then
+                        Do
+                            ellipsoids.Add(reader.GetAttribute("Name"))
+                        Loop While reader.ReadToNextSibling("Ellipsoid")
+                    End If
+                End Using
             End Using
-        End Using
+        End If
 
         Return {projections, ellipsoids}
 

@@ -316,7 +316,7 @@ Public Class Matrix
         Dim strBuilder As New StringBuilder()
         Dim myData As Double()() = _data
         Try
-            Dim test As String = myData(0)(0).ToString()
+            Dim test As String = (0.0#).ToString(format)
         Catch ex As System.Exception
             Throw New System.Exception("Wrong format entered")
         End Try

@@ -108,7 +108,7 @@ Public Class HorizontalAngle
         ' vertical angles are passed in that order.
         If data.Deflections.TryGetValue(_conn(0), deflection) Then
             resid = resid + Me.DeflectionReduction(deflection(0), deflection(1),
-                                                   Aij, Aiz, Vij, Viz)
+                                                   Aij, Aiz, Vij, Viz) / 10000
         End If
         If (Math.Abs(resid + 400)) < (Math.Abs(resid)) Then
             resid = resid + 400
@@ -161,7 +161,7 @@ Public Class HorizontalAngle
     Private Function DeflectionReduction(ByVal deflecNS As Double, ByVal deflecWE As Double,
                                          ByVal azif As Double, ByVal azib As Double,
                                          ByVal uif As Double, ByVal uib As Double)
-        Dim sToCs As Double = 400 * 10
+        Dim sToCs As Double = 400.0R * 10000.0R / (360.0R * 3600.0R)
         deflecNS = deflecNS * sToCs
         deflecWE = deflecWE * sToCs
         ' Both vertical angles are turned into zenith distances.
@@ -353,7 +353,7 @@ Public Class HorizontalAngle
 
     Public Overrides ReadOnly Property AdjustedValue() As Double
         Get
-            Return MyBase.AdjustedValue + Me._reduction
+            Return MyBase.AdjustedValue + Me._reduction / 10000
         End Get
     End Property
 

@@ -419,7 +419,7 @@ Namespace Adjustment
                 ' The deflection correction applies only when the occupied station has an entry in
                 ' data.Deflections.
                 If adjData.Deflections.TryGetValue(_conn(0), deflections) Then
-                    simObs += DeflectionReduction(deflections(0), deflections(1), azij, uij)
+                    simObs += DeflectionReduction(deflections(0), deflections(1), azij, uij) / 10000
                 End If
                 'Reducing the difference is not ok: if simObs go over 200 gons
                 If Math.Abs(simObs + 400) < Math.Abs(simObs) Then
@@ -474,7 +474,7 @@ Namespace Adjustment
         End Function
         Private Function DeflectionReduction(ByVal deflecNS As Double, ByVal deflecWE As Double, _
                                              ByVal azij As Double, ByVal uij As Double) As Double
-            Dim arcTosec As Double = 4000
+            Dim arcTosec As Double = 400.0R * 10000.0R / (360.0R * 3600.0R)
             ' Turns the elevation angle into a zenith distance; 2S is a Short literal, so this is
             ' π/2.
             uij = (Math.PI / 2S) - uij
@@ -598,7 +598,7 @@ Namespace Adjustment
             Get
                 ' Adds the reduction stored by DeflectionReduction, which is 0 when the station
                 ' has no deflections.
-                Return MyBase.AdjustedValue + _reduction
+                Return MyBase.AdjustedValue + _reduction / 10000
             End Get
         End Property
 

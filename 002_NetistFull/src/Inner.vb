@@ -17,7 +17,8 @@ Public Class Inner
             chBox_scale.Checked = True
             lstBox_rankDef.Items.Clear()
             lstBox_rankDef.Items.Add("Vertical Translation")
-            lbl_num.Text = "1"
+            lstBox_rankDef.Items.Add("Scale")
+            lbl_num.Text = "2"
         Else
             chBox_scale.Checked = False
             lstBox_rankDef.Items.Add("Vertical Translation")
@@ -54,12 +55,12 @@ Public Class Inner
     End Sub
 
     Private Sub chBox_scale_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chBox_scale.CheckedChanged
-        ' Only data.scale differs between the branches.
         If chBox_scale.Checked = True Then
             data.scale = True
             lstBox_rankDef.Items.Clear()
             lstBox_rankDef.Items.Add("Vertical Translation")
-            lbl_num.Text = "1"
+            lstBox_rankDef.Items.Add("Scale")
+            lbl_num.Text = "2"
         Else
             data.scale = False
             lstBox_rankDef.Items.Clear()

@@ -20,6 +20,7 @@ Partial Public Class LevellingAdjustment
         Dim inner As New PartialInner(Me)
         inner.StartPosition = FormStartPosition.CenterParent
         inner.ShowDialog(_prj)
+        inner.Dispose()
         stp.Start()
 
         ' Only design 4 with points listed in resmereswt continues; otherwise nothing is adjusted

@@ -275,6 +275,7 @@ Partial Public Class LevellingAdjustment
         Dim innerForm As New Inner(Me)
         innerForm.StartPosition = FormStartPosition.CenterParent
         innerForm.ShowDialog(_prj)
+        innerForm.Dispose()
         stp.Start()
         ' Cancelling leaves data without any new results from this phase.
         If data.innercanceled = True Then

@@ -18,6 +18,7 @@ Partial Public Class LevellingAdjustment
         stp.Stop()
         Dim choice As New NormalC(Me) With {.StartPosition = FormStartPosition.CenterParent}
         choice.ShowDialog(_prj)
+        choice.Dispose()
         stp.Start()
         If data.residentdesm = 1 Or data.residentdesm = 2 Then
             If data.residentdesm = 1 Then

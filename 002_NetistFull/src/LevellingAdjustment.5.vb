@@ -350,6 +350,7 @@ Partial Public Class LevellingAdjustment
         Dim gfl As New PartialInner(Me)
         gfl.StartPosition = FormStartPosition.CenterParent
         gfl.ShowDialog(_prj)
+        gfl.Dispose()
         stp.Start()
 
 

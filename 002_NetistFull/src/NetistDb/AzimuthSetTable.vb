@@ -59,11 +59,11 @@ Public Class AzimuthSetTable : Inherits ObservationSetTable
     End Sub
 
     ''' <summary>
-    ''' Rows.Remove accepts the removal at once, so a later adapter Update sends no DELETE for this
+    ''' Delete marks a loaded row as Deleted, so a later adapter Update sends a DELETE for this
     ''' row.
     ''' </summary>
     Public Sub Remove(ByVal row As AzimuthSetRow)
-        Rows.Remove(CType(row, DataRow))
+        row.Delete()
     End Sub
 
     Public Function GetNewAzimuthSet() As AzimuthSetRow

@@ -166,11 +166,10 @@ Public Class GpsBaselineSetTable : Inherits ObservationSetTable
     End Sub
 
     ''' <summary>
-    ''' Rows.Remove deletes and accepts the change at once. The row never holds a Deleted state, so
-    ''' a later adapter Update sends no DELETE for it.
+    ''' Delete marks a loaded row as Deleted, so a later adapter Update sends a DELETE for it.
     ''' </summary>
     Public Sub Remove(ByVal row As GpsBaselineSetRow)
-        Rows.Remove(CType(row, DataRow))
+        row.Delete()
     End Sub
 
     ''' <summary>

@@ -62,7 +62,7 @@ Partial Public Class TotalStationSetTable
     End Sub
 
     Public Sub Remove(ByVal tsRow As TotalStationSetRow)
-        Rows.Remove(tsRow)
+        tsRow.Delete()
     End Sub
 
     Public Function GetNewTotalStationSetRow() As TotalStationSetRow
@@ -295,7 +295,7 @@ Partial Public Class TSDirectionSetTable
     End Sub
 
     Public Sub Remove(ByVal tsDirSetRow As TSDirectionSetRow)
-        Rows.Remove(tsDirSetRow)
+        tsDirSetRow.Delete()
     End Sub
 
     Public Function GetNewTSDirectionSet() As TSDirectionSetRow
@@ -479,7 +479,7 @@ Partial Public Class TSHorizontalAngleSetTable
     End Sub
 
     Public Sub Remove(ByVal tsHorAngleSetRow As TSHorizontalAngleSetRow)
-        Rows.Remove(tsHorAngleSetRow)
+        tsHorAngleSetRow.Delete()
     End Sub
 
     Public Function GetNewTSHorizontalAngleSet() As TSHorizontalAngleSetRow

@@ -131,7 +131,7 @@ Public Class StationsTable
     End Sub
 
     Public Sub Remove(ByVal station As StationRow)
-        Me.Rows.Remove(station)
+        station.Delete()
     End Sub
 
     Public Function GetNewStation() As StationRow

@@ -14,8 +14,8 @@ Public Class XLambertDouble
         MyBase.New(x)
         MyBase.prType = [Type].LDP
         ' SP1 and SP2 are required; a missing element throws.
-        Me.sp1 = x.Element("SP1").Value
-        Me.sp2 = x.Element("SP2").Value
+        Me.sp1 = Double.Parse(x.Element("SP1").Value, System.Globalization.CultureInfo.InvariantCulture)
+        Me.sp2 = Double.Parse(x.Element("SP2").Value, System.Globalization.CultureInfo.InvariantCulture)
     End Sub
 
     Public Overrides Function CreateXml() As XElement

@@ -193,6 +193,30 @@ Public Class ApproximationTests
         Assert.All(st.Zip(expected, Function(r, h) r.Height - h), Sub(d) Assert.True(Math.Abs(d) < 0.000001, d.ToString))
     End Sub
 
+    <Fact>
+    Public Sub Approximate_Levelling_AnIsolatedReferenceAndStation_TheConnectedOneStillComputed()
+        Dim prj As New DodosProject(NewProjectPath(), Nothing, New NetistOptions(NetistOptions.ProjectType.Vertical))
+        Dim ds = prj.DatabaseData
+        Dim st As New List(Of Station1DRow)
+        For Each s In {("BM1", True, 100.0), ("BM2", True, 50.0), ("P1", False, 0.0), ("P2", False, 0.0)}
+            Dim r = ds.Stations.GetNewStation1D()
+            r.Name = s.Item1 : r.Known = s.Item2 : r.Height = s.Item3
+            ds.Stations.Add(r)
+            st.Add(r)
+        Next
+        ' Only BM1 -> P1 is observed: BM2 and P2 are isolated, as many as the references.
+        Dim lev = Link(ds.SpiritLevelling.GetNewLevellingSet(), st(0), st(2))
+        lev.LevellingValue = 1.2345
+        ds.SpiritLevelling.Add(lev)
+
+        Dim ok As EventHandler = Sub(s, e) Application.OpenForms.OfType(Of ApproximateResults)().FirstOrDefault(Function(f) f.Visible)?.btn_ok.PerformClick()
+        AddHandler Application.Idle, ok
+        Dim messages = Answering(AddressOf prj.Approximate, "OK")
+        RemoveHandler Application.Idle, ok
+        Assert.Empty(messages)
+        Assert.Equal(101.2345, st(2).Height, 6)
+    End Sub
+
     ' A grid written as a .grd: header lines, a blank line, the values north to south, west to east.
     Private Shared Function WriteGrid(header As String, values As Double()) As String
         Dim f = Path.Combine(Path.GetTempPath(), "i13_" & Guid.NewGuid().ToString("N") & ".grd")

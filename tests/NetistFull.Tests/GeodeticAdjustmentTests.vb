@@ -241,6 +241,11 @@ Public Class GeodeticAdjustmentTests
     End Sub
 
     <Fact>
+    Public Sub AzimuthEquationPlanar_DueSouth_IsHalfATurn()
+        Assert.Equal(Math.PI, GeodeticFunctions.AzimuthEquationPlanar({4000.0, 5000.0}, {3500.0, 5000.0}), 12)
+    End Sub
+
+    <Fact>
     Public Sub HorizontalAngle_Statistics_KeepTheResidualOfTheSolvedPass()
         ' One pass: C and D move by their whole corrections (centimetres), and the angle at C of the
         ' consistent network must still be met, as the residual of that pass says.
@@ -262,6 +267,11 @@ Public Class GeodeticAdjustmentTests
         For Each k In truth.Keys
             Assert.All(Offset(proc.ProcessData.Stations(k).Coordinates, truth(k), proc.Dimension), Sub(d) Assert.InRange(d, -0.0001, 0.0001))
         Next
+    End Sub
+
+    <Fact>
+    Public Sub Ellipse_EqualVariancesWithACovariance_LiesHalfwayBetweenTheAxes()
+        Assert.Equal(Math.PI / 4, New Ellipse(2, 2, 1, 1).Azimuth, 12)
     End Sub
 
     <Fact>

@@ -187,6 +187,22 @@ Public Class LevellingAdjustmentTests
         Assert.Equal(before + 1, ResultsWindows())
     End Sub
 
+    ' With the scale constraint the covariance meets both constraints: each row of CxFull sums to
+    ' zero weighted by the approximate heights, and the height Sds stay small.
+    <Fact>
+    Public Sub InnerWithScale_CovarianceMeetsBothConstraints()
+        Dim n = Network()
+        n.Prj.ProjectOptions.UsedGpsLevellingModel = NetistOptions.GpsLevellingModelType.None
+
+        Dim d = Adjust(n, "Inner+")
+
+        Assert.Equal(9, d.resf)
+        For i = 0 To 4
+            Assert.InRange(d.rescxdgv(i), 0.0, 0.001)
+            Assert.Equal(0.0, Enumerable.Range(0, 5).Sum(Function(j) d.CxFull(i, j) * (Heights(j) + Offsets(j))), 9)
+        Next
+    End Sub
+
     <Theory>
     <InlineData(NetistOptions.LevellingWeightType.Length)>
     <InlineData(NetistOptions.LevellingWeightType.StandardDeviation)>

@@ -169,4 +169,40 @@ Public Class NetistDbTests
         prj.Dispose()
     End Sub
 
+    ' A save the database refuses part way (a name it holds already) keeps every change pending,
+    ' so the next save writes the station sent before the refusal.
+    <Fact>
+    Public Sub Geodetic_SaveRefusedPartway_KeepsTheChangesForTheNextSave()
+        Dim prj = NewGeoProject()
+        Dim ds = prj.DataBaseEditor.LoadDataBase()
+        AddStation(ds, "A")
+        prj.DataBaseEditor.UpdateDatabase(ds)
+        Dim other As New NetistDataSet(prj.ProjectOptions)
+        AddStation(other, "B")
+        Dim a = AddStation(other, "A")
+        Assert.Single(Answering(Sub() prj.DataBaseEditor.UpdateDatabase(other), "OK"))
+        other.Stations.Rows.Remove(a)
+        prj.DataBaseEditor.UpdateDatabase(other)
+        Assert.Equal("A B", Scalar(Db(prj), "SELECT GROUP_CONCAT(NAME, ' ') FROM STATIONS;"))
+        prj.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub Levelling_SaveRefusedPartway_KeepsTheChangesForTheNextSave()
+        Dim dir = Path.Combine(Path.GetTempPath(), "i8_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(dir)
+        Dim prj As New DodosProject(Path.Combine(dir, "v"), Nothing, New NetistOptions(NetistOptions.ProjectType.Vertical))
+        Dim editor As New DodosDbEditor(prj)
+        Dim ds As New DodosDataSet(), other As New DodosDataSet()
+        Dim a = ds.Stations.GetNewStation1D(), b = other.Stations.GetNewStation1D(), a2 = other.Stations.GetNewStation1D()
+        a.Name = "A" : b.Name = "B" : a2.Name = "A"
+        ds.Stations.Add(a) : other.Stations.Add(b) : other.Stations.Add(a2)
+        editor.UpdateDatabase(ds)
+        Assert.Single(Answering(Sub() editor.UpdateDatabase(other), "OK"))
+        other.Stations.Rows.Remove(a2)
+        editor.UpdateDatabase(other)
+        Assert.Equal("A B", Scalar($"Data Source = {prj.ProjectFilePath}.ndb;", "SELECT GROUP_CONCAT(NAME, ' ') FROM STATIONS;"))
+        prj.Dispose()
+    End Sub
+
 End Class

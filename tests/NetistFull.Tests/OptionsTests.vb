@@ -197,6 +197,20 @@ Public Class OptionsTests
             End Sub)
     End Sub
 
+    ' A catalogue that does not load is kept as it is, not overwritten by the empty one on closing.
+    <Fact>
+    Public Sub Library_UnreadableCustomXml_KeptWhenTheWindowCloses()
+        WithCustomXml(
+            Sub()
+                Dim text = "<Data><Projections/><Ellipsoids><Ellipsoid Name='Mine'>"
+                System.IO.File.WriteAllText(CustomXml, text)
+                Dim f As New EllipsoidAndProjectionForm
+                Assert.Equal({"Xml Files"}, Answering(AddressOf f.Show, "OK"))
+                f.Close()
+                Assert.Equal(text, System.IO.File.ReadAllText(CustomXml))
+            End Sub)
+    End Sub
+
     Public Shared ReadOnly Property ProjectTypes As TheoryData(Of NetistOptions.ProjectType)
         Get
             Return New TheoryData(Of NetistOptions.ProjectType) From {
@@ -323,4 +337,12 @@ Public Class OptionsTests
         Assert.Equal(lon, back.Longitude(Coordinates.GeodeticCoord.Unit.Degrees), 9)
     End Sub
 
+    <Fact>
+    Public Sub LambertSingleParallel_WithAScaleFactor_PutsItsOriginOnTheFalseOrigin()
+        Dim ell As New XEllipsoid With {.EllipsoidName = "E", .SemiMajorAxis = 6378206.4, .InverseFlattening = 294.9786982}
+        Dim formula = XProjection.CreateXmlProjection(XElement.Parse("<Projection Type='LSP' Name='L'><CP>18</CP><CM>-77</CM><FE>250000</FE><FN>150000</FN><SF>0.9999</SF></Projection>")).GetProjectionFormula(ell.CreateEllipsoidObject)
+        Dim ne = New Coordinates.GeodeticCoord(18, -77, 0, Coordinates.GeodeticCoord.Unit.Degrees).Convert(formula)
+        Assert.Equal(150000, ne.Northing, 3)
+        Assert.Equal(250000, ne.Easting, 3)
+    End Sub
 End Class

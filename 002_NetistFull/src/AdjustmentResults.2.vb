@@ -1,4 +1,4 @@
-Imports MatLib
+Imports MatLibO
 Imports System.Drawing.Drawing2D
 Imports System.Windows.Forms.DataVisualization
 Imports System.Windows.Forms.DataVisualization.Charting

@@ -1,4 +1,4 @@
-Imports MatLib
+Imports MatLibO
 Imports System.Text
 
 Partial Class AdjustmentResults

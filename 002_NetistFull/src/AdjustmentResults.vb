@@ -1,4 +1,4 @@
-Imports MatLib
+Imports MatLibO
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Class AdjustmentResults
     Inherits System.Windows.Forms.Form

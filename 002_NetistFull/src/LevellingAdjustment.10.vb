@@ -1,6 +1,4 @@
-Imports NetistFull.EN_13803_2.NetistVectors
 Imports MatLibO
-Imports NetistFull.Shared.NetistCommon
 Imports System.Xml.Linq
 Partial Public Class LevellingAdjustment
 

@@ -1,5 +1,4 @@
 Imports System.Math
-Imports MatLibO.Matrices
 Imports MatLibO
 Partial Public Class LevellingAdjustment
 

@@ -2,7 +2,6 @@ Imports MatLibO
 Imports System.Math
 Imports System.Security.AccessControl
 Imports System.Windows.Forms.DataVisualization.Charting
-Imports NetistFull.ProgramSettings
 Imports System.Diagnostics
 Partial Public Class LevellingAdjustment
 

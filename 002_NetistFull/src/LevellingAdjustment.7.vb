@@ -1,4 +1,3 @@
-Imports NetistFull.Utilities.Levelling.GnssTransform
 Imports MatLibO
 
 

@@ -1,16 +1,8 @@
-Imports NetistFull.ProjectOptions
-Imports NetistFull.ProjectPaths
-Imports NetistFull.DataFilenames
 Imports System.Math
 Imports MatLibO
 Imports MatLibO.Matrix
 Imports MatLibO.Vector
-Imports NetistFull.NetistTransformations
-Imports NetistFull.NetistErrorModels
-Imports NetistFull.InputFilesReader
 Imports System.Data.SQLite
-Imports NetistFull.ProjectImportExport
-Imports NetistFull.GDBMethods
 Imports System.Windows.Forms.DataVisualization.Charting
 
 Partial Public Class LevellingAdjustment

@@ -1,5 +1,4 @@
 Imports M = MatLibO.Matrix
-Imports MLabels = MatLibO.Matrix.Labels
 ''' <summary>
 ''' Dialog that lets the user mark control station coordinates as fixed or weighted, and stores them
 ''' in the process data on Ok.

@@ -1,4 +1,3 @@
-Imports NetistFull.TaskPacket
 Imports MatLibO
 Namespace Adjustment
 

@@ -184,7 +184,7 @@ Public Class NQLevellingExporter
         Dim tmp As Double() = New Double(1) {}
 
         ' Zenith and its sd are in gon (400 per circle). The earth curvature term is the one the
-        ' adjustment uses (LevellingAdjustment.2.vb), so the exported equations are those solved.
+        ' adjustment uses (LevellingAdjustment.Phase1.vb), so the exported equations are those solved.
         zenith *= Math.PI / 200
         zenithSd *= Math.PI / 200
         Dim k As Double = distance * Math.Sin(zenith) / (2 * 6371000)

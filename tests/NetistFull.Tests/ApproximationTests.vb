@@ -9,7 +9,7 @@ Public Class ApproximationTests
 
     ' A project path as AddNewProject makes it: a folder of its own, no extension.
     Private Shared Function NewProjectPath() As String
-        Dim dir = Path.Combine(Path.GetTempPath(), "i13_" & Guid.NewGuid().ToString("N"))
+        Dim dir = Path.Combine(Path.GetTempPath(), "approx_" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(dir)
         Return Path.Combine(dir, "net")
     End Function
@@ -219,7 +219,7 @@ Public Class ApproximationTests
 
     ' A grid written as a .grd: header lines, a blank line, the values north to south, west to east.
     Private Shared Function WriteGrid(header As String, values As Double()) As String
-        Dim f = Path.Combine(Path.GetTempPath(), "i13_" & Guid.NewGuid().ToString("N") & ".grd")
+        Dim f = Path.Combine(Path.GetTempPath(), "approx_" & Guid.NewGuid().ToString("N") & ".grd")
         File.WriteAllText(f, header.Replace(" ", vbLf) & vbLf & vbLf & String.Join(vbLf, values) & vbLf)
         Return f
     End Function

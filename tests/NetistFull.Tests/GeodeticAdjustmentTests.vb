@@ -15,9 +15,9 @@ Public Class GeodeticAdjustmentTests
 
     ' A project on a new database, as AddNewProject makes it.
     Private Shared Function NewProject(type As NetistOptions.ProjectType) As GeoProject
-        Dim dir = Path.Combine(Path.GetTempPath(), "i11_" & Guid.NewGuid.ToString("N"))
+        Dim dir = Path.Combine(Path.GetTempPath(), "geo_" & Guid.NewGuid.ToString("N"))
         Directory.CreateDirectory(dir)
-        Return New GeoProject(Path.Combine(dir, "i11_geo"), Nothing, New NetistOptions(type))
+        Return New GeoProject(Path.Combine(dir, "geo"), Nothing, New NetistOptions(type))
     End Function
 
     Private Shared Function DimensionOf(prj As GeoProject) As Dimension

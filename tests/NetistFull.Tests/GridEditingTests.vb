@@ -16,11 +16,11 @@ Public Class GridEditingTests
         dgv.EndEdit()
     End Sub
 
-    ' Job 8: what is typed in the stations grid passes the form's own checks (DMS latitude in, one
+    ' What is typed in the stations grid passes the form's own checks (DMS latitude in, one
     ' beyond 90 degrees refused, a type chosen by its name), and closing writes it to the database.
     <Fact>
     Public Sub StationsTyped_PassTheFormsChecks_AndAreSavedOnClosing()
-        Dim dir = Path.Combine(Path.GetTempPath(), "i8g_" & Guid.NewGuid().ToString("N"))
+        Dim dir = Path.Combine(Path.GetTempPath(), "grid_" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(dir)
         Using prj As New GeoProject(Path.Combine(dir, "g"), Nothing, New NetistOptions(NetistOptions.ProjectType.Geodetic))
             Dim ds = prj.DataBaseEditor.LoadDataBase()

@@ -54,7 +54,7 @@ Public Class ImportTests
     End Sub
 
     Private Shared Function NewProjectPath(name As String) As String
-        Dim dir = Path.Combine(Path.GetTempPath(), "i9_" & Guid.NewGuid().ToString("N"))
+        Dim dir = Path.Combine(Path.GetTempPath(), "import_" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(dir)
         Return Path.Combine(dir, name)
     End Function
@@ -131,12 +131,12 @@ Public Class ImportTests
     Public Sub TextImport_GeodeticProject_EveryRecordReachesTheDatabase_AndCloseAsksToSaveIt()
         ' GeoProject.ImportFile (Import Text): the file dialog, the import into the working copy,
         ' then orb Close asks to save, and Yes writes the .ndb that the project opens from again.
-        Dim path = NewProjectPath("i9_geo"), file = IO.Path.GetTempFileName()
+        Dim path = NewProjectPath("geo"), file = IO.Path.GetTempFileName()
         IO.File.WriteAllLines(file, GeoText)
         Dim prj As New GeoProject(path, Nothing, New NetistOptions(NetistOptions.ProjectType.Geodetic))
         prj.Show()
         Assert.Equal({"Open", "Text File Import"}, Answering(Sub() prj.ImportFile(INetistProject.InputFileType.Text), file, "OK"))
-        Assert.Equal({"Closing i9_geo"}, Answering(AddressOf prj.Close, "Yes"))
+        Assert.Equal({"Closing geo"}, Answering(AddressOf prj.Close, "Yes"))
         Using reopened As New GeoProject(path, Nothing, New NetistOptions(path))
             Dim back = reopened.DataBaseEditor.LoadDataBase()
             Dim st = back.Stations.Rows.Cast(Of StationRow).ToDictionary(Function(s) s.Name, Function(s) s)
@@ -191,7 +191,7 @@ Public Class ImportTests
     <InlineData(NetistOptions.CoordinateType.Projected)>
     Public Sub TextImport_LevellingProject_EveryRecordGoesIntoTheProjectDataSet(coords As NetistOptions.CoordinateType)
         Dim opts As New NetistOptions(NetistOptions.ProjectType.Vertical) With {.UsedCoordinateType = coords}
-        Using prj As New DodosProject(NewProjectPath("i9_lev"), Nothing, opts)
+        Using prj As New DodosProject(NewProjectPath("lev"), Nothing, opts)
             Dim lines = LevText.ToArray()
             If coords = NetistOptions.CoordinateType.Projected Then
                 lines(0) = "ST BM1 Ref H 100.0000 SD 0.001 GEO 40.10"
@@ -237,7 +237,7 @@ Public Class ImportTests
         Assert.Empty(ds.TSDirectionSets.Rows)
         Assert.Single(ds.LevellingSets.Rows)
 
-        Using prj As New DodosProject(NewProjectPath("i9_lev"), Nothing, New NetistOptions(NetistOptions.ProjectType.Vertical))
+        Using prj As New DodosProject(NewProjectPath("lev"), Nothing, New NetistOptions(NetistOptions.ProjectType.Vertical))
             Assert.Equal(Log("Error in ST, at line number 2", "Error in ST, at line number 3", "Error in ST, at line number 4", "Error in TS, at line number 5"),
                          ImportText(New TextFileImporter1D(prj), {
                             "ST BM1 Ref G 38.0 23.7 100.0",
@@ -258,7 +258,7 @@ Public Class ImportTests
     <InlineData(NetistOptions.ProjectType.Local3d)>
     <InlineData(NetistOptions.ProjectType.Geodetic)>
     Public Sub ExcelTemplate_SheetsAndHeadersOfTheProjectType(type As NetistOptions.ProjectType)
-        Dim path = NewProjectPath("i9_tpl")
+        Dim path = NewProjectPath("tpl")
         Dim file = path & ".xlsx"
         Dim opts As New NetistOptions(type)
         Dim expected As String()
@@ -296,7 +296,7 @@ Public Class ImportTests
     <InlineData(NetistOptions.ProjectType.Geodetic)>
     <InlineData(NetistOptions.ProjectType.Vertical)>
     Public Sub ExcelImport_FilledTemplate_SameDataAsTheEqualTextFile(type As NetistOptions.ProjectType)
-        Dim path = NewProjectPath("i9_xls")
+        Dim path = NewProjectPath("xls")
         Dim file = path & ".xlsx"
         Dim opts As New NetistOptions(type)
         Dim fromText As DataSet, fromExcel As DataSet, log As String
@@ -331,7 +331,7 @@ Public Class ImportTests
     <InlineData(NetistOptions.CoordinateType.Geodetic)>
     <InlineData(NetistOptions.CoordinateType.Projected)>
     Public Sub ExcelImport_LevellingStationSd_ZeroTakesTheDefault_NegativeLogged(coords As NetistOptions.CoordinateType)
-        Dim path = NewProjectPath("i9_sd")
+        Dim path = NewProjectPath("sd")
         Dim opts As New NetistOptions(NetistOptions.ProjectType.Vertical) With {.UsedCoordinateType = coords}
         Using prj As New DodosProject(path, Nothing, opts)
             Dim template = New ExcelTemplates(prj, path & ".xlsx")

@@ -34,18 +34,18 @@ Public Class LevellingAdjustmentTests
             Next
             h.Close()
         Next
-        Application.OpenForms.OfType(Of AdjustmentResults)().Where(Function(f) f.Text.StartsWith("i12_lev")).ToList().ForEach(Sub(f) f.Close())
+        Application.OpenForms.OfType(Of AdjustmentResults)().Where(Function(f) f.Text.StartsWith("levnet")).ToList().ForEach(Sub(f) f.Close())
         dirs.ForEach(Sub(d) Directory.Delete(d, True))
     End Sub
 
     Private Function NewProject() As Net
-        Dim dir = Path.Combine(Path.GetTempPath(), "i12_lev_" & Guid.NewGuid().ToString("N"))
+        Dim dir = Path.Combine(Path.GetTempPath(), "levnet_" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(dir)
         dirs.Add(dir)
         Dim host As New Form With {.IsMdiContainer = True}
         host.Show()
         hosts.Add(host)
-        Dim n As New Net With {.Prj = New DodosProject(Path.Combine(dir, "i12_lev"), host, New NetistOptions(NetistOptions.ProjectType.Vertical))}
+        Dim n As New Net With {.Prj = New DodosProject(Path.Combine(dir, "levnet"), host, New NetistOptions(NetistOptions.ProjectType.Vertical))}
         n.Prj.Show()
         Return n
     End Function

@@ -9,7 +9,7 @@ Public Class NetistDbTests
 
     ' A new project of the kind; its constructor has the editor make the database from the embedded schema.
     Private Shared Function NewGeoProject() As GeoProject
-        Dim dir = Path.Combine(Path.GetTempPath(), "i8_" & Guid.NewGuid().ToString("N"))
+        Dim dir = Path.Combine(Path.GetTempPath(), "db_" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(dir)
         Return New GeoProject(Path.Combine(dir, "g"), Nothing, New NetistOptions(NetistOptions.ProjectType.Geodetic))
     End Function
@@ -125,7 +125,7 @@ Public Class NetistDbTests
 
     <Fact>
     Public Sub Levelling_StationsAndObservations_WrittenAndReadBack()
-        Dim dir = Path.Combine(Path.GetTempPath(), "i8_" & Guid.NewGuid().ToString("N"))
+        Dim dir = Path.Combine(Path.GetTempPath(), "db_" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(dir)
         ' The project's constructor makes the .ndb with its own editor; a second one works on the same file.
         Dim prj As New DodosProject(Path.Combine(dir, "v"), Nothing, New NetistOptions(NetistOptions.ProjectType.Vertical))
@@ -189,7 +189,7 @@ Public Class NetistDbTests
 
     <Fact>
     Public Sub Levelling_SaveRefusedPartway_KeepsTheChangesForTheNextSave()
-        Dim dir = Path.Combine(Path.GetTempPath(), "i8_" & Guid.NewGuid().ToString("N"))
+        Dim dir = Path.Combine(Path.GetTempPath(), "db_" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(dir)
         Dim prj As New DodosProject(Path.Combine(dir, "v"), Nothing, New NetistOptions(NetistOptions.ProjectType.Vertical))
         Dim editor As New DodosDbEditor(prj)

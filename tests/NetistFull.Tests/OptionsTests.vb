@@ -14,7 +14,7 @@ Public Class OptionsTests
                                                        New Double() {38, 24, 4205815.0198, 500000}}
 
     Private Shared Function NewProjectPath(name As String) As String
-        Dim dir = Path.Combine(Path.GetTempPath(), "i10_" & Guid.NewGuid().ToString("N"))
+        Dim dir = Path.Combine(Path.GetTempPath(), "options_" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(dir)
         Return Path.Combine(dir, name)
     End Function
@@ -71,7 +71,7 @@ Public Class OptionsTests
 
     <Fact>
     Public Sub EditOptions_SwitchToGeodetic_AsksThenConvertsTheStationsAndKeepsTheOptions()
-        Dim prj As New GeoProject(NewProjectPath("i10_job"), Nothing, Tm87Options(NetistOptions.ProjectType.Geodetic))
+        Dim prj As New GeoProject(NewProjectPath("edit"), Nothing, Tm87Options(NetistOptions.ProjectType.Geodetic))
         prj.ProjectOptions.UsedCoordinateType = NetistOptions.CoordinateType.Projected
         GeoStations(prj, Tm87Known.Select(Function(k) New Double() {k(2), k(3)}).ToArray)
         Using form As New OptionsForm(prj.ProjectOptions, prj)
@@ -130,7 +130,7 @@ Public Class OptionsTests
                     pe.AddProjection(xml)
                     pe.Show()
                     pe.cb_type.SelectedIndex = 3 ' Lambert Double Parallel
-                    Enter(pe.txtbox_name, "i10 LCC")
+                    Enter(pe.txtbox_name, "My LCC")
                     Enter(pe.txtbox_f0, "38 0 0") : Enter(pe.txtbox_l0, "24 0 0") : Enter(pe.txtbox_FE, "500000")
                     Enter(pe.txtbox_extra1, "37 0 0") : Enter(pe.txtbox_extra2, "40 30 0")
                     pe.btn_edit.PerformClick()
@@ -144,7 +144,7 @@ Public Class OptionsTests
                     Assert.Equal({"Ellipsoid"}, Answering(AddressOf ee.btn_edit.PerformClick, "OK"))
                     Assert.Equal("", ee.txtbox_name.Text)
                     Assert.False(ee.btn_edit.Enabled)
-                    Enter(ee.txtbox_name, "i10 Krassowsky")
+                    Enter(ee.txtbox_name, "My Krassowsky")
                     Enter(ee.txtbox_a, "6378245")
                     ee.rb_b.Checked = True
                     Enter(ee.txtbox_secondary, "6356863.019")
@@ -154,11 +154,11 @@ Public Class OptionsTests
                 xml.SaveCustomXmlDoc()
 
                 Dim names = XmlFilesPE.GetAllNamesForOptions()
-                Assert.Equal({"Local", "UTM Zone 34N", "UTM Zone 35N", "TM87", "i10 LCC"}, names(0))
-                Assert.Equal({"None", "GRS80", "WGS84", "International 1924", "Bessel 1841", "i10 Krassowsky"}, names(1))
-                Dim ell As New XEllipsoid(XmlFilesPE.GetElementDirectly("i10 Krassowsky", XmlFilesPE.DataType.Ellipsoids))
+                Assert.Equal({"Local", "UTM Zone 34N", "UTM Zone 35N", "TM87", "My LCC"}, names(0))
+                Assert.Equal({"None", "GRS80", "WGS84", "International 1924", "Bessel 1841", "My Krassowsky"}, names(1))
+                Dim ell As New XEllipsoid(XmlFilesPE.GetElementDirectly("My Krassowsky", XmlFilesPE.DataType.Ellipsoids))
                 Assert.Equal(298.3, ell.InverseFlattening, 5)
-                Dim lcc = CType(XProjection.CreateXmlProjection(XmlFilesPE.GetElementDirectly("i10 LCC", XmlFilesPE.DataType.Projections)), XLambertDouble)
+                Dim lcc = CType(XProjection.CreateXmlProjection(XmlFilesPE.GetElementDirectly("My LCC", XmlFilesPE.DataType.Projections)), XLambertDouble)
                 Assert.Equal(New XLambertDouble With {.SecondStandardParallelDMS = "40 30 0"}.SecondStandardParallelDMS, lcc.SecondStandardParallelDMS)
                 Assert.Equal(500000, lcc.FalseEasting)
             End Sub)
@@ -168,7 +168,7 @@ Public Class OptionsTests
     Public Sub Library_BuiltInEntries_ReadOnlyAndNotDeleted_UserEntryDeletedOnClose()
         WithCustomXml(
             Sub()
-                System.IO.File.WriteAllText(CustomXml, "<Data><Projections/><Ellipsoids><Ellipsoid Name='i10 Mine'><A>6378000</A><INVF>300</INVF></Ellipsoid></Ellipsoids></Data>")
+                System.IO.File.WriteAllText(CustomXml, "<Data><Projections/><Ellipsoids><Ellipsoid Name='Mine'><A>6378000</A><INVF>300</INVF></Ellipsoid></Ellipsoids></Data>")
                 Using pe As New ProjectionEditor
                     pe.EditProjection(New XmlFilesPE, XProjection.CreateXmlProjection("TM87", New XmlFilesPE), XmlFilesPE.BuildType.BuiltIn)
                     pe.Show()
@@ -188,10 +188,10 @@ Public Class OptionsTests
                                  Return Answering(AddressOf f.DeleteToolStripMenuItem.PerformClick, "OK")
                              End Function
                 Assert.Single(delete("GRS80")) ' "Cannot delete predefined Ellipsoids"
-                Assert.Empty(delete("i10 Mine"))
+                Assert.Empty(delete("Mine"))
                 Dim left = f.lstv_ellipsoids.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToList
                 Assert.Contains("GRS80", left)
-                Assert.DoesNotContain("i10 Mine", left)
+                Assert.DoesNotContain("Mine", left)
                 f.Close()
                 Assert.Equal({"None", "GRS80", "WGS84", "International 1924", "Bessel 1841"}, XmlFilesPE.GetAllNamesForOptions()(1))
             End Sub)
@@ -235,7 +235,7 @@ Public Class OptionsTests
         o.AdjustmentOptions.MaxIterations = 7
         o.AdjustmentOptions.FTestAlpha = 0.01
         o.AdjustmentOptions.SolveGpsParameters = True
-        Dim file = NewProjectPath("i10_nex")
+        Dim file = NewProjectPath("nex")
         o.SaveToXml(file)
 
         Dim loaded As New NetistOptions(file)
@@ -256,7 +256,7 @@ Public Class OptionsTests
 
     <Fact>
     Public Sub CoordinatesConversion_GeodeticToTm87AndBack_KnownValuesToTheFourDecimalsItKeeps()
-        Dim prj As New GeoProject(NewProjectPath("i10_conv"), Nothing, Tm87Options(NetistOptions.ProjectType.Geodetic))
+        Dim prj As New GeoProject(NewProjectPath("conv"), Nothing, Tm87Options(NetistOptions.ProjectType.Geodetic))
         GeoStations(prj, Tm87Known.Select(Function(k) New Double() {k(0), k(1)}).ToArray)
 
         ' A failed write would show "Cannot Update database..".
@@ -281,7 +281,7 @@ Public Class OptionsTests
     <Fact>
     Public Sub CoordinateTransformers_LevellingStations_ToEastingNorthingAndBack()
         Dim opts = Tm87Options(NetistOptions.ProjectType.Vertical)
-        Dim prj As New DodosProject(NewProjectPath("i10_lev"), Nothing, opts)
+        Dim prj As New DodosProject(NewProjectPath("lev"), Nothing, opts)
         For Each k In Tm87Known
             Dim s = prj.DatabaseData.Stations.GetNewStation1D()
             s.Name = "L" & k(1) : s.Coordinate1 = k(0) : s.Coordinate2 = k(1)

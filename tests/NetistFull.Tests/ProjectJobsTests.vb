@@ -9,7 +9,7 @@ Imports Xunit
 Public Class ProjectJobsTests
 
     Private Shared Function NewFolder() As String
-        Dim dir = Path.Combine(Path.GetTempPath(), "i8_" & Guid.NewGuid().ToString("N"))
+        Dim dir = Path.Combine(Path.GetTempPath(), "jobs_" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(dir)
         Return dir
     End Function
@@ -34,7 +34,7 @@ Public Class ProjectJobsTests
         Return CType(form.GetType().GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form), T)
     End Function
 
-    ' Job 1: the New Project dialog's Ok, for each of its four types, in the combo's order.
+    ' The New Project dialog's Ok, for each of its four types, in the combo's order.
     <Fact>
     Public Sub NewProject_EachType_HasNexAndDatabaseAndReopensWithTheSameOptions()
         Dim dir = NewFolder()
@@ -65,7 +65,7 @@ Public Class ProjectJobsTests
         Directory.Delete(dir, True)
     End Sub
 
-    ' Job 1 from the second start on: Mono saves the untouched projects folder setting empty, and
+    ' From the second start on: Mono saves the untouched projects folder setting empty, and
     ' the start's fallback must be a folder where New Project can make the project.
     <Fact>
     Public Sub NewProject_AfterTheProjectsFolderWasSavedEmpty_IsMadeInTheStartsFallback()
@@ -76,7 +76,7 @@ Public Class ProjectJobsTests
             Using form As New MainFormV2(), dlg As New AddNewProject()
                 form.Show()
                 dlg.Show()
-                Ctl(Of TextBox)(dlg, "txtbox_name").Text = "i16_" & Guid.NewGuid().ToString("N")
+                Ctl(Of TextBox)(dlg, "txtbox_name").Text = "new_" & Guid.NewGuid().ToString("N")
                 Ctl(Of Button)(dlg, "btn_ok").PerformClick()
                 Assert.True(File.Exists(dlg.ProjectPath & ".nex") AndAlso File.Exists(dlg.ProjectPath & ".ndb"))
                 Application.OpenForms.OfType(Of DodosProject).Single(Function(p) p.ProjectFilePath = dlg.ProjectPath).Close()
@@ -88,7 +88,7 @@ Public Class ProjectJobsTests
         End Try
     End Sub
 
-    ' Job 2: Load of a project made with New finds it open, whichever way each built its path.
+    ' Load of a project made with New finds it open, whichever way each built its path.
     <Fact>
     Public Sub Load_OfAProjectMadeWithNew_FindsItAlreadyOpen()
         Dim dir = NewFolder()
@@ -105,7 +105,7 @@ Public Class ProjectJobsTests
         Directory.Delete(dir, True)
     End Sub
 
-    ' Jobs 5, 7: Exit answered No on one changed project and Cancel on the next keeps both open
+    ' Exit answered No on one changed project and Cancel on the next keeps both open
     ' with their working copies; these go only when the windows really close.
     <Fact>
     Public Sub Exit_CancelledAtTheSecondProject_KeepsBothWorkingCopies()
@@ -130,7 +130,7 @@ Public Class ProjectJobsTests
         Directory.Delete(dir, True)
     End Sub
 
-    ' Jobs 2, 3, 8: data written through the editor, saved, and read back by a new project on the same path.
+    ' Data written through the editor, saved, and read back by a new project on the same path.
     <Fact>
     Public Sub GeodeticData_SavedAndReopened_IsReadBackAndDrawn()
         Dim path = IO.Path.Combine(NewFolder(), "g")
@@ -182,7 +182,7 @@ Public Class ProjectJobsTests
         Directory.Delete(IO.Path.GetDirectoryName(path), True)
     End Sub
 
-    ' Job 10, geodetic side: the adjustment reader skips SELEC 0 rows.
+    ' The geodetic adjustment reader skips SELEC 0 rows.
     <Fact>
     Public Sub DisabledGeodeticObservation_IsLeftOutByTheAdjustmentReader()
         Dim path = IO.Path.Combine(NewFolder(), "d")
@@ -198,7 +198,7 @@ Public Class ProjectJobsTests
         Directory.Delete(IO.Path.GetDirectoryName(path), True)
     End Sub
 
-    ' Job 4: Save As moves the working copy and writes the .nex and .ndb under the new name.
+    ' Save As moves the working copy and writes the .nex and .ndb under the new name.
     <Fact>
     Public Sub SaveAs_BothKinds_WriteTheProjectUnderTheNewName()
         Dim dir = NewFolder()
@@ -228,7 +228,7 @@ Public Class ProjectJobsTests
         Directory.Delete(dir, True)
     End Sub
 
-    ' Job 2: what LoadProject catches as "Corrupted File" / "Invalid File".
+    ' What LoadProject catches as "Corrupted File" / "Invalid File".
     <Fact>
     Public Sub CorruptOrMissingNex_ThrowsWhatLoadProjectCatches()
         Dim dir = NewFolder()

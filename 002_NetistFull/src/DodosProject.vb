@@ -90,7 +90,6 @@ Public Class DodosProject
         Dim gpsitems As ICollection(Of NetistDb.GpsLevellingSetRow) = _ds.GpsLevelling.Select(gpslevselectedrows, "", DataViewRowState.CurrentRows)
         'Create connections for calculations
         Dim j As Integer = 0
-        Dim countl As Integer = 0
         Dim stations_notinsys_bool(n - 1) As Boolean
         For Each drrow As NetistDb.Station1DRow In _ds.Stations.Rows
             If drrow.RowState <> DataRowState.Deleted Then
@@ -115,7 +114,6 @@ Public Class DodosProject
                 Next
 
                 If bool = False Then
-                    countl = countl + 1
                     stations_notinsys_bool(j) = True
                 End If
                 j = j + 1

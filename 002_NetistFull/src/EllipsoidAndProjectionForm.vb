@@ -10,8 +10,8 @@ Public Class EllipsoidAndProjectionForm
     ''' </summary>
     ''' <param name="type"></param>
     Public Sub ChangeTab(ByVal type As XmlFilesPE.DataType)
-        ' Setting SelectedIndex raises SelectedIndexChanged, which also swaps the Add button's
-        ' handler. Any type other than Ellipsoids shows the projections tab.
+        ' Setting SelectedIndex raises SelectedIndexChanged once the window is shown, which also
+        ' swaps the Add button's handler. Any type other than Ellipsoids shows the projections tab.
         If type = XmlFilesPE.DataType.Ellipsoids Then
             Me.tbc_data.SelectedIndex = 1
             Exit Sub
@@ -27,9 +27,9 @@ Public Class EllipsoidAndProjectionForm
         ' Remplit les deux listes avec les données 
         FillLists()
 
-        ' The Add button has no Handles clause. Tab 0 is selected from the start, and
-        ' SelectedIndexChanged does not fire for it, so the projection handler is attached here.
-        AddHandler Me.btn_add.Click, AddressOf Me.Add_Projection_Click
+        ' The Add button has no Handles clause. SelectedIndexChanged does not fire for the tab
+        ' selected before the window is shown, so the handler of that tab is attached here.
+        tbc_data_SelectedIndexChanged(Me, EventArgs.Empty)
 
     End Sub
 
@@ -109,7 +109,7 @@ Public Class EllipsoidAndProjectionForm
 
             If list Is lstv_projections Then
                 ' On a à faire à une projection
-                Dim proj As XProjection = XProjection.CreateXmlProjection(name, xmlData)
+                Dim proj As XProjection = XProjection.CreateXmlProjection(xmlData.GetElement(name, XmlFilesPE.DataType.Projections, CType(item.Tag, XmlFilesPE.BuildType)))
 
                 If Not proj Is Nothing Then
                     ' La projection existe vraiment 
@@ -141,7 +141,7 @@ Public Class EllipsoidAndProjectionForm
         Dim sItem As ListViewItem = selectedItems(0)
         Dim name As String = sItem.Text
         ' ON récupère l'élément associé 
-        Dim el As XElement = xmlData.GetElement(name, CType(sItem.ListView.Tag, XmlFilesPE.DataType), XmlFilesPE.BuildType.All)
+        Dim el As XElement = xmlData.GetElement(name, CType(sItem.ListView.Tag, XmlFilesPE.DataType), CType(sItem.Tag, XmlFilesPE.BuildType))
 
         If sItem.ListView Is lstv_projections Then
             Dim proj As XProjection = XProjection.CreateXmlProjection(el)

@@ -197,6 +197,51 @@ Public Class OptionsTests
             End Sub)
     End Sub
 
+    ' Runs action; returns the editors it opened, each with its a or false easting as shown, closed unchanged.
+    Private Shared Function EditorsOpened(action As Action) As List(Of String)
+        Dim seen As New List(Of String)
+        Using t As New Timer With {.Interval = 50}
+            AddHandler t.Tick, Sub()
+                                   For Each ed In Application.OpenForms.OfType(Of Form).Where(Function(x) x.Visible AndAlso (TypeOf x Is EllipsoidEditor OrElse TypeOf x Is ProjectionEditor)).ToList
+                                       seen.Add(If(TypeOf ed Is EllipsoidEditor, "a " & CType(ed, EllipsoidEditor).txtbox_a.Text, "FE " & CType(ed, ProjectionEditor).txtbox_FE.Text))
+                                       ed.Close()
+                                   Next
+                               End Sub
+            t.Start()
+            action()
+        End Using
+        Return seen
+    End Function
+
+    ' The tab chosen before the window is shown decides what Add adds; Edit and a double click open the
+    ' row's own entry where a user entry has a built-in name.
+    <Fact>
+    Public Sub Library_AddOnTheChosenTab_EditAndDoubleClickOpenTheRowsOwnEntry()
+        WithCustomXml(
+            Sub()
+                System.IO.File.WriteAllText(CustomXml, "<Data><Projections><Projection Type='TM' Name='TM87'><CP>0</CP><CM>24</CM><FE>200000</FE><FN>0</FN><SF>0.9996</SF></Projection></Projections>" &
+                                            "<Ellipsoids><Ellipsoid Name='GRS80'><A>6378000</A><INVF>300</INVF></Ellipsoid></Ellipsoids></Data>")
+                Dim f As New EllipsoidAndProjectionForm
+                f.ChangeTab(XmlFilesPE.DataType.Ellipsoids)
+                f.Show()
+                Assert.StartsWith("a ", EditorsOpened(AddressOf f.btn_add.PerformClick).Single)
+
+                Dim userRow = f.lstv_ellipsoids.Items.Cast(Of ListViewItem).Single(Function(i) i.Text = "GRS80" AndAlso CInt(i.Tag) = 1)
+                userRow.Selected = True
+                GetType(ContextMenuStrip).GetMethod("SetSourceControl", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.cms, {f.lstv_ellipsoids})
+                f.cms.Show(f.lstv_ellipsoids, Drawing.Point.Empty)
+                Assert.Contains("6378000", EditorsOpened(AddressOf f.EditToolStripMenuItem.PerformClick).Single)
+
+                f.ChangeTab(XmlFilesPE.DataType.Projections)
+                Dim projections = Find(Of ListView)(f, "lstv_projections")
+                Dim userProj = projections.Items.Cast(Of ListViewItem).Single(Function(i) i.Text = "TM87" AndAlso CInt(i.Tag) = 1)
+                Dim centre = New Drawing.Point(userProj.Bounds.X + 5, userProj.Bounds.Y + userProj.Bounds.Height \ 2)
+                Dim doubleClick = GetType(EllipsoidAndProjectionForm).GetMethod("lst_projection_MouseDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                Assert.Contains("200000", EditorsOpened(Sub() doubleClick.Invoke(f, {projections, New MouseEventArgs(MouseButtons.Left, 2, centre.X, centre.Y, 0)})).Single)
+                f.Close()
+            End Sub)
+    End Sub
+
     ' A catalogue that does not load is kept as it is, not overwritten by the empty one on closing.
     <Fact>
     Public Sub Library_UnreadableCustomXml_KeptWhenTheWindowCloses()
